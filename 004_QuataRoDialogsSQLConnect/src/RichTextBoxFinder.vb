@@ -32,6 +32,7 @@ Public Class RichTextBoxFinder
             .optDown.Checked = Me.DefaultDirection = SearchDirectionHint.Down
             ' LastFound is only enabled by Find once a search succeeds.
             .optStartLastFound.Enabled = False
+            Me.FirstSearch = True
             .optStartCurrent.Checked = True
 
             .Show(parentForm)
@@ -102,6 +103,8 @@ Public Class RichTextBoxFinder
             If intLoc < 0 Then
                 MsgBox(Localize.TextNotFound, MsgBoxStyle.Exclamation)
             Else
+                ' Mono's Find does not select the match, so it is selected here.
+                rtf.Select(intLoc, .txtFindText.Text.Length)
                 If Me.FirstSearch Then  'it worked, enable the optStartLastFound
                     Me.FirstSearch = False
                     frm.optStartLastFound.Enabled = True
