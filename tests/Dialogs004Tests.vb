@@ -45,7 +45,7 @@ Public Class Dialogs004Tests
             dlg.AcceptButton.PerformClick()
             PumpUntil(Function() boxes.Shown.Count > 0)
 
-            Dim expected As String = Messages.uiConnectFailedTitle & "|" & String.Format(Messages.uiConnectFailedMessage, "127.0.0.1,1", String.Empty)
+            Dim expected As String = QuataRo.Dialogs.SQLConnect.Messages.uiConnectFailedTitle & "|" & String.Format(QuataRo.Dialogs.SQLConnect.Messages.uiConnectFailedMessage, "127.0.0.1,1", String.Empty)
             Assert.StartsWith(expected, boxes.Shown.Single())
             Assert.True(boxes.Shown(0).Length > expected.Length)
             Assert.NotEqual(DialogResult.OK, dlg.DialogResult)
@@ -81,7 +81,7 @@ Public Class Dialogs004Tests
         Using dlg As New SQLConnectDialog()
             dlg.Show()
             dlg.cmbSQLServer.DroppedDown = True
-            PumpUntil(Function() dlg.cmbSQLServer.Enabled AndAlso Not dlg.cmbSQLServer.Items.Contains(Messages.uiProgressStatusSearch))
+            PumpUntil(Function() dlg.cmbSQLServer.Enabled AndAlso Not dlg.cmbSQLServer.Items.Contains(QuataRo.Dialogs.SQLConnect.Messages.uiProgressStatusSearch))
             Assert.Equal({String.Empty}, dlg.cmbSQLServer.Items.Cast(Of String)().ToArray())
             Assert.True(dlg.cmbSQLServer.Enabled)
         End Using

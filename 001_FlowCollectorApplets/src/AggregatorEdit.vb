@@ -49,6 +49,8 @@ Public Class AggregatorEdit
             colChecked.AspectGetter = AddressOf Aggregation_GetAspectDescription
 
             ListViewState.LocalizeListView(AggregateFields)
+            AddHandler txtDatabaseSaveInterval.KeyPress, AddressOf ONLY_NUMERIC_TEXT
+            AddHandler txtDatabaseSaveInterval.TextChanged, AddressOf FieldInfoChanged
         Catch ex As Exception
         End Try
 
@@ -142,6 +144,47 @@ Public Class AggregatorEdit
         End Try
 
         Return True
+    End Function
+
+    Private Function Hide() As Boolean Implements IManagementApplet.Hide
+        If g_IsChanged AndAlso MessageBox.Show(ResourceText.SaveChanges, Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            SaveAggregatorSettings()
+        End If
+        SaveListViewState()
+        g_pSettings.RemoveButton(STR_SPLIT1)
+        g_pSettings.RemoveButton(STR_APPLY)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Lists the fields, checks the configured key fields and shows the flush interval.
+    ''' </summary>
+    Private Sub LoadAndPopulate()
+        Dim config As New FlowCollectorConfig
+        Try
+            config = Serializer.FromXMLFile(Of FlowCollectorConfig)(config, GetConfigFile())
+        Catch
+        End Try
+        Dim options As New StandaloneAggregatorConfiguration
+        Try
+            options = Serializer.FromXML(Of StandaloneAggregatorConfiguration)(options, config.AggregatorSpecialOptions)
+        Catch
+        End Try
+
+        m_checkedAggregatedFields.Clear()
+        For Each name As String In options.AggregateKeyFields
+            Dim field As IPCollector.TemplateType
+            If [Enum].TryParse(name, field) Then m_checkedAggregatedFields.Add(field)
+        Next
+        AggregateFields.SetObjects(ReadAggregatedFields())
+        txtDatabaseSaveInterval.Text = config.DatabaseFlushInterval.ToString()
+        RestoreListViewState()
+        g_IsChanged = False
+    End Sub
+
+    ''' <summary>The configuration file the collector service reads.</summary>
+    Private Function GetConfigFile() As String
+        Return Path.Combine(CollectorCommonPath.GetQuataRoCommonFolder, CStr(g_pSettings.GetOption("IPCollector")) & ".v3.xml")
     End Function
 
     Public Function IsSearchSupported() As Boolean Implements IManagementApplet.IsSearchSupported
@@ -240,9 +283,9 @@ Public Class AggregatorEdit
         Try
             ' The current UI culture name fills {0}, so de-DE gives Aggregation_de-DE.xml. Without
             ' that file the neutral Aggregation.xml is used.
-            Dim Config As String = String.Format(System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "ConfigFiles\Aggregation_{0}.xml"), Globalization.CultureInfo.CurrentUICulture.Name)
+            Dim Config As String = String.Format(System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "ConfigFiles", "Aggregation_{0}.xml"), Globalization.CultureInfo.CurrentUICulture.Name)
             If IO.File.Exists(Config) = False Then
-                Config = Path.Combine(Application.StartupPath, "ConfigFiles\Aggregation.xml")
+                Config = Path.Combine(Application.StartupPath, "ConfigFiles", "Aggregation.xml")
             End If
             ' If reading fails, fields keeps the default instance and the list shows whatever it
             ' holds.
@@ -272,7 +315,7 @@ Public Class AggregatorEdit
 
     Private Sub SaveAggregatorSettings()
         'load flowcollector config
-        Dim lastconfig As String = Path.Combine(CollectorCommonPath.GetQuataRoCommonFolder, "FlowCollectorConfig.xml")
+        Dim lastconfig As String = GetConfigFile()
         Dim fallbackconfig As New FlowCollectorConfig
         Try
             ' Loaded into a temporary so a throw leaves the default config in place, and saving

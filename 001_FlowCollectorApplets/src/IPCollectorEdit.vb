@@ -117,6 +117,18 @@ Partial Public Class IPCollectorEdit
 
   End Function
 
+  Private Function Hide() As Boolean Implements IManagementApplet.Hide
+
+    tmrRefreshService.Stop()
+    If m_Modified AndAlso MessageBox.Show(ResourceText.SaveChanges, Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+      SaveData()
+    End If
+    m_ManagementHost.RemoveButton("NODE_SAVE")
+    m_ManagementHost.RemoveButton("NODE_RELOADCERT")
+    Return True
+
+  End Function
+
   Private Sub SetFilter(ByVal listView As BrightIdeasSoftware.ObjectListView, ByVal s As String)
     SetFilter(listView, s, StringComparison.CurrentCultureIgnoreCase)
   End Sub
@@ -167,11 +179,62 @@ Partial Public Class IPCollectorEdit
 
   Private Function GetConfigFile() As String
 
-    ' Each service instance has its own file; with the default name this gives
-    ' "IPCollectorV5.IPCollector.xml".
-    Return String.Format("IPCollectorV5.{0}.xml", Me.m_Service)
+    ' Each service instance has its own file, the one the service reads; with the default name
+    ' this gives "IPCollector.v3.xml".
+    Return String.Format("{0}.v3.xml", Me.m_Service)
 
   End Function
+
+  ''' <summary>
+  ''' Fills the form from the service's configuration file (defaults when it can't be read).
+  ''' </summary>
+  Private Sub LoadData()
+
+    Dim oMng As New FlowCollectorConfig
+    Dim edits As Control() = {txtPort, txtLogsFolder, txtMaxLogSize, cmbLogLevel, cmbCompressionMode, cmbNewLogPeriod}
+    Try
+      oMng = SerializeExtensions.Serializer.FromXMLFile(Of FlowCollectorConfig)(oMng, _
+        System.IO.Path.Combine(CollectorCommonPath.GetQuataRoCommonFolder, GetConfigFile()))
+    Catch
+    End Try
+
+    Try
+      m_WConnection = New SqlClient.SqlConnectionStringBuilder(oMng.ConnectionString)
+    Catch
+      m_WConnection = New SqlClient.SqlConnectionStringBuilder()
+    End Try
+
+    RemoveHandler txtPort.KeyPress, AddressOf OnlyNum
+    RemoveHandler txtMaxLogSize.KeyPress, AddressOf OnlyNum
+    AddHandler txtPort.KeyPress, AddressOf OnlyNum
+    AddHandler txtMaxLogSize.KeyPress, AddressOf OnlyNum
+    RemoveHandler chkRespectTimeZone.CheckedChanged, AddressOf ControlModified
+    For Each c As Control In edits
+      RemoveHandler c.TextChanged, AddressOf ControlModified
+    Next
+
+    txtPort.Text = oMng.Ports
+    txtLogsFolder.Text = oMng.BinLogPath
+    txtMaxLogSize.Text = (oMng.MaxBinFileSize / 1024 / 1024).ToString(Globalization.CultureInfo.InvariantCulture)
+    cmbLogLevel.DataSource = [Enum].GetValues(oMng.LogLevel.GetType())
+    cmbLogLevel.SelectedItem = oMng.LogLevel
+    cmbCompressionMode.DataSource = [Enum].GetValues(oMng.CompressionMode.GetType())
+    cmbCompressionMode.SelectedItem = oMng.CompressionMode
+    cmbNewLogPeriod.DataSource = [Enum].GetValues(oMng.NewLogPeriod.GetType())
+    cmbNewLogPeriod.SelectedItem = oMng.NewLogPeriod
+    chkRespectTimeZone.Checked = oMng.RespectTimeZone
+    FlowSources.SetObjects(oMng.FlowSources)
+
+    RefreshServiceInfo()
+    TestConnection()
+
+    AddHandler chkRespectTimeZone.CheckedChanged, AddressOf ControlModified
+    For Each c As Control In edits
+      AddHandler c.TextChanged, AddressOf ControlModified
+    Next
+    m_Modified = False
+
+  End Sub
 
   Private Sub SaveData()
 

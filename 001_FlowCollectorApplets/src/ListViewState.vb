@@ -119,14 +119,14 @@ Public Class ListViewState
             While dr.Read
                 ' Each column's Tag holds the field name to read; item.Tag takes the row's
                 ' first field whatever column 0 shows.
-                Dim item As New ListViewItem(CType(dr, IDataRecord).GetValue(ListView.Columns(0).Tag).ToString.Trim)
+                Dim item As New ListViewItem(dr.Item(ListView.Columns(0).Tag).ToString.Trim)
                 item.Tag = dr.Item(0)
                 'Populate Each Column
                 For Each column As ColumnHeader In ListView.Columns
                     Try
                         ' Column 0 is skipped because its value is already the item text.
                         If column.Index > 0 Then
-                            Dim _value As String = CType(dr, IDataRecord).GetValue(column.Tag).ToString.Trim
+                            Dim _value As String = dr.Item(column.Tag).ToString.Trim
                             If Not References Is Nothing Then
                                 Try
                                     ' A column without a reference entry keeps the raw value.

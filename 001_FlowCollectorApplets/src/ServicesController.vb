@@ -198,6 +198,11 @@ Public Class ServicesController
         Return True
     End Function
 
+    Private Shadows Function Hide() As Boolean Implements IManagementApplet.Hide
+        Me.tmrRefreshStatus.Stop()
+        Return True
+    End Function
+
     Public Shadows Function IsSearchSupported() As Boolean Implements IManagementApplet.IsSearchSupported
         Return False
     End Function

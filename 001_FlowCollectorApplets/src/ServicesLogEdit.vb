@@ -4,6 +4,7 @@ Imports QuataRo.FlowCollector.Protocols
 Imports QuataRo.FlowCollector.Configuration
 Imports QuataRo.Shared.Components
 Imports QuataRo.Dialogs.Shared
+Imports QuataRo.Dialogs.SQLConnect
 Imports BrightIdeasSoftware
 
 Public Class ServicesLogEdit
@@ -147,9 +148,12 @@ Public Class ServicesLogEdit
 
             ' The watcher is pointed at the folder and file name of the log that was chosen,
             ' replacing the previous target.
-            fsWatch.Path = Path.GetDirectoryName(fLogFile)
-            fsWatch.Filter = Path.GetFileName(fLogFile)
-            fsWatch.EnableRaisingEvents = True
+            fsWatch.EnableRaisingEvents = False
+            If Directory.Exists(Path.GetDirectoryName(fLogFile)) Then
+                fsWatch.Path = Path.GetDirectoryName(fLogFile)
+                fsWatch.Filter = Path.GetFileName(fLogFile)
+                fsWatch.EnableRaisingEvents = True
+            End If
 
             With fHost
                 .AddButton(ManagementButtonKeys.Splitter, String.Empty, ManagementButtonTypeEnum.Splitter)
@@ -162,6 +166,14 @@ Public Class ServicesLogEdit
         Catch ex As Exception
             MsgBox(ex.ToString())
         End Try
+        Return True
+    End Function
+
+    Private Function Hide() As Boolean Implements IManagementApplet.Hide
+        fsWatch.EnableRaisingEvents = False
+        fHost.RemoveButton(ManagementButtonKeys.Splitter)
+        fHost.RemoveButton(ToolbarKeys.ClearLog)
+        fHost.RemoveButton(ToolbarKeys.OpenFolder)
         Return True
     End Function
 
@@ -249,7 +261,7 @@ Public Class ServicesLogEdit
                     End If
                 End If
 
-                ReDim abLogContent((fsLog.Length - fsLog.Position))
+                ReDim abLogContent((fsLog.Length - fsLog.Position) - 1)
 
                 fsLog.Read(abLogContent, 0, abLogContent.Length)
 

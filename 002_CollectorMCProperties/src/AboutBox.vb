@@ -3,6 +3,14 @@ Imports System.Reflection
 Partial Friend NotInheritable Class AboutBox
     Inherits Form
 
+    Private Sub AboutBox_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+        Text = AssemblyTitle()
+        lblProductVersion.Text = AssemblyProduct() & " " & AssemblyVersion()
+        lblCopyright.Text = AssemblyCopyright()
+        lblCompanyName.Text = AssemblyCompany()
+        textBoxDescription.Text = AssemblyDescription()
+    End Sub
+
     ''' <summary>
     ''' The fallback takes the file name from CodeBase, a URI. For example, "App.exe" gives "App".
     ''' </summary>

@@ -160,15 +160,15 @@ Friend NotInheritable Class ActivationForm
             keyRoot.AppendChild(keyXmlDoc.CreateElement(StringConstants.Text10)).InnerText = txtComment.Text
         End If
 
-        Dim builder As New PageCache
+        Dim builder As New ConfigurationStore
         Try
             ' A missing or unreadable key file is ignored, and ComputeKey runs whether or not
             ' Fetch succeeded.
             Try
-                builder.Fetch(m_ActivationKeyFile)
+                builder.LoadFromDisk(m_ActivationKeyFile)
             Catch
             End Try
-            keyRoot.AppendChild(keyXmlDoc.CreateElement(StringConstants.Text09)).InnerText = builder.ComputeKey()
+            keyRoot.AppendChild(keyXmlDoc.CreateElement(StringConstants.Text09)).InnerText = builder.GetHash()
         Catch ex As Exception
             MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             wizActivation.ActivatePage(wizActivation.SelectedPage)
@@ -185,7 +185,7 @@ Friend NotInheritable Class ActivationForm
             ' Any upload failure, network or HTTP, falls through to the save-to-file path below.
             ' The response bytes are not inspected.
             Dim Data_Response() As Byte = WebClient_Request.UploadFile(StringConstants.Text14, File_Key)
-            builder.Ignore(IO.Path.GetFileNameWithoutExtension(File_Key))
+            builder.ResetSourcePath(IO.Path.GetFileNameWithoutExtension(File_Key))
             LinkTextBuilder.SetLinkText(lblFinishText, Resources2.GetText04())
             wizActivation.ActivatePage(PageFinish)
             Try
@@ -248,23 +248,23 @@ Friend NotInheritable Class ActivationForm
         ValidateErrorNoSerial(Nothing, EventArgs.Empty)
     End Sub
 
-    Public Sub ShowKeyDetails(ByVal key As PageCache)
+    Public Sub ShowKeyDetails(ByVal key As ConfigurationStore)
 
-        txtKeyOwner.Text = key.GetMetadata().GetValue(StringConstants.Text01, String.Empty)
-        txtKeySerial.Text = key.GetMetadata().GetValue(StringConstants.Text02, String.Empty)
-        txtKeyValidTo.Text = key.GetLastUpdated().ToString
-        txtKeySupportTo.Text = key.GetMetadata().GetSupportTo().ToString
-        txtKeyDescription.Text = key.GetMetadata().Description.ToString
+        txtKeyOwner.Text = key.GetValues().GetExtra(StringConstants.Text01, String.Empty)
+        txtKeySerial.Text = key.GetValues().GetExtra(StringConstants.Text02, String.Empty)
+        txtKeyValidTo.Text = key.GetLastUpdate().ToString
+        txtKeySupportTo.Text = key.GetValues().GetEffectiveDate().ToString
+        txtKeyDescription.Text = key.GetValues().Description.ToString
 
         lstKeyAttributes.Items.Clear()
         ' Owner and serial have their own text boxes, so they are left out of this list. Each
         ' remaining entry reads "key: value".
-        lstKeyAttributes.Items.AddRange(key.GetMetadata().Attributes.Where(Function(u) u.Key <> StringConstants.Text01 AndAlso u.Key <> StringConstants.Text02) _
+        lstKeyAttributes.Items.AddRange(key.GetValues()._extras.Where(Function(u) u.Key <> StringConstants.Text01 AndAlso u.Key <> StringConstants.Text02) _
         .Select(Function(u) u.Key & ": " & u.Value).ToArray)
 
         ' The label is shown only on the failure path and never hidden here. A valid key clears
         ' its text instead.
-        If key.GetSnapshot() = KeyStatus.Valid Then
+        If key.GetConfigSection() = ConfigSection.Valid Then
             Me.lblKeyError.Text = String.Empty
         Else
             Me.lblKeyError.Text = Resources2.GetText15()
@@ -273,9 +273,9 @@ Friend NotInheritable Class ActivationForm
     End Sub
 
     Public Sub LoadPendingKey()
-        Dim cKey As New PageCache
+        Dim cKey As New ConfigurationStore
         ' Fetch errors propagate to BeforeSwitchPages, which shows the message.
-        cKey.Fetch(m_ActivationKeyFile)
+        cKey.LoadFromDisk(m_ActivationKeyFile)
         ShowKeyDetails(cKey)
     End Sub
 
@@ -283,16 +283,16 @@ Friend NotInheritable Class ActivationForm
         ' Returns False only when the file is missing. Errors from Refresh propagate to the
         ' caller.
         If File.Exists(txtActivationKeyPath.Text) Then
-            Dim xkey As New PageCache
-            xkey.Refresh(txtActivationKeyPath.Text, True)
-            txtActivateValidTo.Text = xkey.GetLastUpdated().ToString
-            txtActivateSupportTo.Text = xkey.GetMetadata().GetSupportTo().ToString
-            txtActivateOwner.Text = xkey.GetMetadata().GetValue(StringConstants.Text01, String.Empty)
-            txtActivateSerial.Text = xkey.GetMetadata().GetValue(StringConstants.Text02, String.Empty)
-            txtActivateDescription.Text = xkey.GetMetadata().Description
+            Dim xkey As New ConfigurationStore
+            xkey.Load(txtActivationKeyPath.Text, True)
+            txtActivateValidTo.Text = xkey.GetLastUpdate().ToString
+            txtActivateSupportTo.Text = xkey.GetValues().GetEffectiveDate().ToString
+            txtActivateOwner.Text = xkey.GetValues().GetExtra(StringConstants.Text01, String.Empty)
+            txtActivateSerial.Text = xkey.GetValues().GetExtra(StringConstants.Text02, String.Empty)
+            txtActivateDescription.Text = xkey.GetValues().Description
 
             lstActivateAttributes.Items.Clear()
-            lstActivateAttributes.Items.AddRange(xkey.GetMetadata().Attributes.Where(Function(u) u.Key <> StringConstants.Text01 AndAlso u.Key <> StringConstants.Text02) _
+            lstActivateAttributes.Items.AddRange(xkey.GetValues()._extras.Where(Function(u) u.Key <> StringConstants.Text01 AndAlso u.Key <> StringConstants.Text02) _
             .Select(Function(u) u.Key & ": " & u.Value).ToArray)
             Return True
         End If
@@ -301,14 +301,14 @@ Friend NotInheritable Class ActivationForm
 
     Private Function LoadActivationRequestFile(ByVal fileName As String) As Boolean
         Try
-            Dim xkey As New PageCache
+            Dim xkey As New ConfigurationStore
             Try
                 ' A failed fetch of the installed key is ignored before the new bytes are written.
-                xkey.Fetch(m_ActivationKeyFile)
+                xkey.LoadFromDisk(m_ActivationKeyFile)
             Catch
 
             End Try
-            xkey.SaveToDisk(File.ReadAllBytes(fileName))
+            xkey.SaveToFile(File.ReadAllBytes(fileName))
             Return True
         Catch ex As Exception
             ' Read or write failures are reported here and returned as False; the caller picks the

@@ -1,4 +1,6 @@
 Imports FlowCollector.Applets
+Imports FlowCollector.Aggregator.Standalone
+Imports IPCollector
 
 Public Class AggregateTemplateForm
     Private mTableName As EnumStorageType
@@ -84,9 +86,9 @@ Public Class AggregateTemplateForm
                 SetTableName(TableName)
                 Strategy = String.Format(ResourceStrings.GetString(1690993487), GetTableName, MapColumnTypes(mSourceColumns), GetStrategy(mTableName, cmbPrimaryKeys.SelectedIndex))
                 Select Case mTableName
-                    Case EnumStorageType.ST_MSSQL
+                    Case EnumStorageType.SqlDatabase
                         Return CreateAggregattionSQLServer(Strategy)
-                    Case EnumStorageType.ST_MYSQL
+                    Case EnumStorageType.MySqlDatabase
                         Return CreateAggregattionMySQL(Strategy)
                     Case Else
                         Throw New Exception("Not supported")
@@ -105,13 +107,13 @@ Public Class AggregateTemplateForm
             Case 0
                 Return String.Empty
             Case 1
-                If tableName = EnumStorageType.ST_MSSQL Then
+                If tableName = EnumStorageType.SqlDatabase Then
                     Return " WITH PRIMARY KEY"
                 Else
                     Return "PRIMARY KEY (idx)"
                 End If
             Case 2
-                If tableName = EnumStorageType.ST_MSSQL Then
+                If tableName = EnumStorageType.SqlDatabase Then
                     Return " WITH UNIQUE KEY"
                 Else
                     Return "PRIMARY KEY (idx)"
@@ -144,7 +146,7 @@ Public Class AggregateTemplateForm
     End Function
 
     Private Sub CreateAggregationObjects(ByVal Connection As SqlClient.SqlConnection)
-        If mTableName = EnumStorageType.ST_MSSQL Then
+        If mTableName = EnumStorageType.SqlDatabase Then
             Dim Script As String = String.Empty
             Dim ResultTable As String = txtTableName.Text
             Dim ColumnList As New System.Text.StringBuilder()
@@ -268,10 +270,10 @@ Public Class AggregateTemplateForm
         Dim locConnection As Data.Common.DbConnection
         Dim locCommand As Data.Common.DbCommand
         Select Case StorageType
-            Case EnumStorageType.ST_MSSQL
+            Case EnumStorageType.SqlDatabase
                 locConnection = New SqlClient.SqlConnection(ConnectionString)
                 locCommand = New SqlClient.SqlCommand(String.Format(ResourceStrings.GetString(1690996630), TableName), CType(locConnection, SqlClient.SqlConnection))
-            Case EnumStorageType.ST_MYSQL
+            Case EnumStorageType.MySqlDatabase
                 locConnection = New MySql.Data.MySqlClient.MySqlConnection(ConnectionString)
                 locCommand = New MySql.Data.MySqlClient.MySqlCommand(String.Format(ResourceStrings.GetString(1690996447), TableName), CType(locConnection, MySql.Data.MySqlClient.MySqlConnection))
             Case Else
@@ -292,10 +294,10 @@ Public Class AggregateTemplateForm
         Dim locConnection As Data.Common.DbConnection
         Dim locCommand As Data.Common.DbCommand
         Select Case StorageType
-            Case EnumStorageType.ST_MSSQL
+            Case EnumStorageType.SqlDatabase
                 locConnection = New SqlClient.SqlConnection(ConnectionString)
                 locCommand = New SqlClient.SqlCommand(String.Format(ResourceStrings.GetString(1690994807), TableName), CType(locConnection, SqlClient.SqlConnection))
-            Case EnumStorageType.ST_MYSQL
+            Case EnumStorageType.MySqlDatabase
                 locConnection = New MySql.Data.MySqlClient.MySqlConnection(ConnectionString)
                 locCommand = New MySql.Data.MySqlClient.MySqlCommand(String.Format(ResourceStrings.GetString(1690996414), TableName), CType(locConnection, MySql.Data.MySqlClient.MySqlConnection))
             Case Else
@@ -314,7 +316,7 @@ Public Class AggregateTemplateForm
 
     Private Sub AggregateTemplateForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         cmbPrimaryKeys.SelectedIndex = 0
-        If mTableName = EnumStorageType.ST_MSSQL Then
+        If mTableName = EnumStorageType.SqlDatabase Then
             chkDropIfExists.Checked = True
         Else
             chkDropIfExists.Enabled = False

@@ -82,7 +82,7 @@ Friend NotInheritable Class AppSettings
     Public Function GetStartDate() As Nullable(Of Date)
         ' A blank string means "not set". An unparseable string also gives Nothing, through
         ' ParseDate.
-        If StringExtension.IsNullOrWhitespace(Me.StartDate) Then
+        If Me.StartDate.IsNullOrWhitespace Then
             Return Nothing
         End If
 
@@ -94,7 +94,7 @@ Friend NotInheritable Class AppSettings
     ''' </summary>
     ''' <returns>La date de fin, ou rien si elle n'est pas renseignée.</returns>
     Public Function GetEndDate() As Nullable(Of Date)
-        If StringExtension.IsNullOrWhitespace(Me.EndDate) Then
+        If Me.EndDate.IsNullOrWhitespace Then
             Return Nothing
         End If
 
@@ -106,7 +106,7 @@ Friend NotInheritable Class AppSettings
     ''' </summary>
     ''' <returns>La date de base, ou le 01/01/2000 si elle n'est pas renseignée.</returns>
     Public Function GetBaseDate() As Date
-        If Not StringExtension.IsNullOrWhitespace(Me.BaseDate) Then
+        If Not Me.BaseDate.IsNullOrWhitespace Then
             ' A base date that is set but cannot be parsed gives Date.MaxValue, not the 01/01/2000
             ' default.
             Return ParseDate(Me.BaseDate).GetValueOrDefault(Date.MaxValue)
@@ -123,7 +123,7 @@ Friend NotInheritable Class AppSettings
     Public Function GetPort() As UShort
         Dim portNumber As Integer
 
-        If StringExtension.IsNullOrWhitespace(Me.Port) Then
+        If Me.Port.IsNullOrWhitespace Then
             ' 65535 stands for "not set", so callers cannot tell it apart from an explicit port
             ' 65535.
             Return UShort.MaxValue

@@ -35,7 +35,7 @@ Friend NotInheritable Class ReportDataLoader
     ''' </summary>
     Private Sub AddConnectionSetting(ByVal Name As String, ByVal configurationID As String)
         Dim configFile As New System.Xml.XmlDocument
-        Dim ConfigPath As String = System.IO.Path.GetDirectoryName(Me.configFileName) + "\" + configurationID + ".config"
+        Dim ConfigPath As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Me.configFileName), configurationID + ".config")
         configFile.Load(ConfigPath)
         Dim configuration As System.Xml.XmlNode = configFile.SelectSingleNode("configuration")
         Dim dbConnection As System.Xml.XmlNode = configuration.SelectSingleNode("collectorsetting/dbconnection")
@@ -129,10 +129,10 @@ Friend NotInheritable Class ReportDataLoader
         Dim reportSetting As ReportQueryDefinition = Me.rsm.Item(key)
         If reportSetting.ReportData Is Nothing Then
             Dim cs As ConnectionEntry = Me.dsm(reportSetting.DataSourceName)
-            ' The connection is built from defaultConnectionSetting and kept on the entry. Later
-            ' reports on the same data source reuse it, whatever setting they pass.
+            ' The connection is built from the data source's own string (defaultConnectionSetting when
+            ' that is empty) and kept on the entry. Later reports on the same data source reuse it.
             If cs.Connection Is Nothing Then
-                cs.Connection = New SqlConnection(defaultConnectionSetting)
+                cs.Connection = New SqlConnection(If(String.IsNullOrEmpty(cs.ConnectionString), defaultConnectionSetting, cs.ConnectionString))
                 cs.Connection.Open()
             End If
             Dim cmd As System.Data.SqlClient.SqlCommand = cs.Connection.CreateCommand

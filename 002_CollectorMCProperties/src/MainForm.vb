@@ -41,8 +41,8 @@ Public NotInheritable Class MainForm
         _toolStripMain.Items.RemoveByKey(name)
     End Sub
 
-    Public Sub AddButton(ByVal name As String, ByVal title As String, ByVal buttonType As ManagementButtonTypeEnum) Implements IManagementHost.AddButton
-        If buttonType = ManagementButtonTypeEnum.Image OrElse buttonType = ManagementButtonTypeEnum.ImageText Then
+    Public Sub AddButton(ByVal name As String, ByVal title As String, Optional ByVal buttonType As ManagementButtonTypeEnum = ManagementButtonTypeEnum.Button) Implements IManagementHost.AddButton
+        If buttonType = ManagementButtonTypeEnum.Button OrElse buttonType = ManagementButtonTypeEnum.ButtonText Then
             Dim sourceImage As Object = ImageResources.GetResourceManager().GetObject(name)
             Dim buttonImage As Image
             ' A resource may be stored as an Icon or an Image, and ToolStripButton needs an Image,
@@ -54,13 +54,13 @@ Public NotInheritable Class MainForm
             End If
 
             Dim button As New ToolStripButton(title, buttonImage, AddressOf toolbarButton_Click, name)
-            button.DisplayStyle = If(buttonType = ManagementButtonTypeEnum.ImageText, ToolStripItemDisplayStyle.ImageAndText, ToolStripItemDisplayStyle.Image)
+            button.DisplayStyle = If(buttonType = ManagementButtonTypeEnum.ButtonText, ToolStripItemDisplayStyle.ImageAndText, ToolStripItemDisplayStyle.Image)
 
             ' Applet buttons go just before _toolbarSeparator, so they stay ahead of the separator
             ' and the relay button, while separators added below are appended at the very end.
             _toolStripMain.Items.Insert(_toolStripMain.Items.IndexOf(_toolbarSeparator), button)
 
-        ElseIf buttonType = ManagementButtonTypeEnum.Separator Then
+        ElseIf buttonType = ManagementButtonTypeEnum.Splitter Then
             _toolStripMain.Items.Add(New ToolStripSeparator With {.Name = name})
         End If
     End Sub
@@ -113,8 +113,22 @@ Public NotInheritable Class MainForm
         End If
     End Sub
 
-    Public Sub AddTreeSubitem(ByVal nameOfParent As String, ByVal nameOfNode As String, ByVal titleOfNode As String) Implements IManagementHost.AddTreeSubitem
-
+    ''' <summary>
+    ''' The node's Tag is its key, so selecting it shows the applet that accepts the key; it goes
+    ''' under that applet's top-level node. A caption in the third place (the log applet's) names it.
+    ''' A key that no applet accepts gets no node.
+    ''' </summary>
+    Public Sub AddTreeSubitem(ByVal key As String, ByVal text As String, Optional ByVal parentKey As String = "") Implements IManagementHost.AddTreeSubitem
+        Dim owner As IManagementApplet = _applets.FirstOrDefault(Function(a) a.CanProcess(key))
+        If owner Is Nothing Then Return
+        Dim node As New TreeNode(If(parentKey = String.Empty, text, parentKey)) With {.Tag = key}
+        Dim parent As TreeNode = _treeMain.Nodes.Cast(Of TreeNode)().FirstOrDefault(Function(n) owner.CanProcess(n.Tag.ToString))
+        If parent Is Nothing Then
+            _treeMain.Nodes.Add(node)
+        Else
+            parent.Nodes.Add(node)
+            parent.Expand()
+        End If
     End Sub
 
     Private Function ConvertToImage(ByVal sourceIcon As Icon) As Image
@@ -173,6 +187,8 @@ Public NotInheritable Class MainForm
         ' helpers
         Dim searchCue As New CueProvider
         searchCue.SetCueText(_toolstripSearch.TextBox, UiStrings.GetResourceString26())
+        ' Mono sizes a tool strip text box by its text, so it is given a minimum width.
+        _toolstripSearch.TextBox.MinimumSize = New Size(160, 0)
 
         Try
             ' The saved splitter width is restored from the same value written on closing; if the
@@ -196,10 +212,10 @@ Public NotInheritable Class MainForm
         ' on every tick.
         _autoTimer.Stop()
         Try
-            Dim cache As New PageCache
-            cache.Fetch(String.Empty)
+            Dim cache As New ConfigurationStore
+            cache.LoadFromDisk(String.Empty)
             ' A non-zero snapshot, or any failure while reading it, opens the activation prompt.
-            If CInt(cache.GetSnapshot()) <> 0 Then
+            If CInt(cache.GetConfigSection()) <> 0 Then
                 _activate_Click(Nothing, New EventArgs)
             End If
         Catch
@@ -230,7 +246,7 @@ Public NotInheritable Class MainForm
     End Sub
 
     Private Sub _activate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim dlg As New ActivationForm(ResourceStrings.GetString(1690997058), PageCache.GetDefaultKey(), String.Empty)
+        Dim dlg As New ActivationForm(ResourceStrings.GetString(1690997058), ConfigurationStore.GetDefaultFileName(), String.Empty)
         dlg.ShowDialog()
     End Sub
 
@@ -247,9 +263,9 @@ Public NotInheritable Class MainForm
 
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
         Try
-            ' The key is opened for writing. If it is absent, nothing is saved and closing goes
+            ' The key is created when absent. If writing fails, nothing is saved and closing goes
             ' on.
-            Registry.CurrentUser.OpenSubKey(ResourceStrings.GetString(1690996872), True).SetValue(ResourceStrings.GetString(1690997108), _splitContainer.SplitterDistance)
+            Registry.CurrentUser.CreateSubKey(ResourceStrings.GetString(1690996872)).SetValue(ResourceStrings.GetString(1690997108), _splitContainer.SplitterDistance)
         Catch
         End Try
     End Sub

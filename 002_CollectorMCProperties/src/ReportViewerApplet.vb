@@ -35,7 +35,7 @@ Public NotInheritable Class ReportViewerApplet
 
     Dim fhost As IManagementHost
     Private fClipPath As String
-    Private fStorage As StorageProperties
+    Private fStorage As FlowCollector.Aggregator.Standalone.StorageProperties
     Private fparameters As ReportParameterInfoCollection
 
     Private Sub Init(ByVal host As IManagementHost) Implements IManagementApplet.Init
@@ -84,10 +84,7 @@ Public NotInheritable Class ReportViewerApplet
     Private Function GetAppDataFolder() As String
         Dim CSIDL_COMMON_DOCUMENTS As Integer = &H2E
 
-        ' Holds 260 characters, the MAX_PATH size the shell call writes into.
-        Dim sb As New System.Text.StringBuilder(260)
-        SHGetFolderPath(IntPtr.Zero, CSIDL_COMMON_DOCUMENTS, IntPtr.Zero, 0UI, sb)
-        Return sb.ToString()
+        Return Environment.GetFolderPath(CType(CSIDL_COMMON_DOCUMENTS, Environment.SpecialFolder))
     End Function
 
     Private Function PopupMenu(ByVal path As String) As Boolean Implements IManagementApplet.PopupMenu
@@ -311,7 +308,7 @@ Public NotInheritable Class ReportViewerApplet
     ''' dataset returns Nothing, the remaining datasets are skipped, but those already added stay.
     ''' </summary>
     Private Sub FillDataSources(ByVal reportDefinitionFileName As String, ByVal dataSources As IList(Of String), ByVal reportParameters As ReportParameterInfoCollection, ByVal datasetsArray As ReportDataSourceCollection)
-        Dim da As ReportDataLoader = New ReportDataLoader(reportDefinitionFileName)
+        Dim da As ReportDataLoader = New ReportDataLoader(Path.ChangeExtension(reportDefinitionFileName, ".config"))
         Dim dataSourceName As String
 
         Try

@@ -10,8 +10,8 @@ Imports SerializeExtensions
 Imports QuataRo.Shared.Components
 
 ''' <summary>
-''' Settings applet for the storage back end. ReadConfig must run before SaveConfig, because
-''' SaveConfig writes into the _storage object that ReadConfig loaded.
+''' Settings applet for the storage back end. SaveConfig writes into the _storage object that
+''' ReadConfig loaded, or into the saved configuration's storage when ReadConfig failed.
 ''' </summary>
 Public NotInheritable Class StorageSettingsApplet
     Inherits UserControl
@@ -96,7 +96,7 @@ Public NotInheritable Class StorageSettingsApplet
 
     Private Function Show(configId As String) As Boolean Implements IManagementApplet.Show
         Try
-            _managementHost.AddButton(ResourceStrings.GetString(1690998849), String.Empty, ManagementButtonTypeEnum.SplitButton)
+            _managementHost.AddButton(ResourceStrings.GetString(1690998849), String.Empty, ManagementButtonTypeEnum.Splitter)
             _managementHost.AddButton(ResourceStrings.GetString(1690993990), UiStrings.GetResourceString25(), ManagementButtonTypeEnum.Button)
             ' Template items are loaded once per applet instance and reused across Show calls.
             ' PopulateFields and SaveConfig look fields up in this list.
@@ -187,7 +187,7 @@ Public NotInheritable Class StorageSettingsApplet
     ''' <returns>List of fields</returns>
     Private Function GetTemplateItems() As List(Of AggregateTemplateItem)
         Dim fieldsFile As String
-        Dim fields As FieldsInfo = Nothing
+        Dim fields As New FieldsInfo
 
         Try
             'Look for the fields file of the current culture
@@ -246,6 +246,7 @@ Public NotInheritable Class StorageSettingsApplet
                 txtMyHostname.Text = mysqlProps.Server
                 txtMyLogin.Text = mysqlProps.UserID
                 txtMyPassword.Text = mysqlProps.Password
+                numMyPort.Value = mysqlProps.Port
                 cbMyTable.Text = _storage.TargetTableName
                 txtMyDatabase.Text = mysqlProps.Database
             Case EnumStorageType.Csv
@@ -322,6 +323,12 @@ Public NotInheritable Class StorageSettingsApplet
         Catch
 
         End Try
+        If _storage Is Nothing Then
+            ' ReadConfig failed: the storage starts from the saved one, and unset choices take the first item.
+            _storage = pluginCfg.Storage
+            cbStorageType.SelectedIndex = Math.Max(0, cbStorageType.SelectedIndex)
+            cbTemplatePreset.SelectedIndex = Math.Max(0, cbTemplatePreset.SelectedIndex)
+        End If
         _storage.Type = CType(cbStorageType.SelectedIndex, EnumStorageType)
         _storage.PresetType = CType(cbTemplatePreset.SelectedIndex, EnumPresetType)
 
@@ -354,6 +361,7 @@ Public NotInheritable Class StorageSettingsApplet
                 Catch
                 End Try
                 myProps.Server = txtMyHostname.Text
+                myProps.Port = Decimal.ToUInt32(numMyPort.Value)
                 myProps.UserID = txtMyLogin.Text
                 myProps.Password = txtMyPassword.Text
                 myProps.Database = txtMyDatabase.Text

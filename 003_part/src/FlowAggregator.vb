@@ -30,7 +30,7 @@ Friend NotInheritable Class FlowAggregator
     Private _connectTimer As System.Threading.Timer
 
     Private _configuration As IPCollector.FlowCollectorConfig
-    Private standaloneConfiguration As FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration
+    Private standaloneConfiguration As New FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration
     Private m_storage As StorageBase
 
     Public Sub New(ByVal flowsStorage As FlowsStorage, ByVal mre As ManualResetEvent)

@@ -33,6 +33,10 @@ Public NotInheritable Class FlowCollector2
     ''' <remarks></remarks>
     Public Event SourceAdded As EventHandler
 
+    Public Sub AddSourceAddedHandler(handler As EventHandler)
+        AddHandler SourceAdded, handler
+    End Sub
+
     ''' <summary>
     ''' Must be set before packets arrive. If it is Nothing, the outer catch logs the failure and
     ''' the packet is not written or parsed.
@@ -127,6 +131,9 @@ Public NotInheritable Class FlowCollector2
         Next
 
         _isCollecting = True
+        If GetServiceID() = LocalizedText.GetMessageSeven() Then
+            Call New Thread(Sub() ReplayBinFiles(Environment.GetCommandLineArgs())).Start()
+        End If
         Logger.Status(Of String)(StringTable.GetString(1658659390), String.Join(StringTable.GetString(1658659559), startedPorts.ToArray()))
         ' When no listener could start there is nothing to collect, so the application exits.
         If startedPorts.Count = 0 Then
@@ -170,7 +177,7 @@ Public NotInheritable Class FlowCollector2
             ' the configured list and raises SourceAdded. Excluded addresses are still logged and
             ' parsed.
             If Not _excludedAddresses.Contains(endPoint.Address) Then
-                If Not _knownAddresses.Contains(endPoint.Address) Then
+                If Not _knownAddresses.Contains(endPoint.Address) AndAlso Not GetConfig().FlowSources.Exists(Function(known) known.Address = endPoint.Address.ToString()) Then
                     Logger.Status(String.Format(StringTable.GetString(1658659520), endPoint.Address))
                     _knownAddresses.Add(endPoint.Address)
 
@@ -260,14 +267,14 @@ Public NotInheritable Class FlowCollector2
     ''' Replays binary log files given on the command line
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub ReplayBinFiles()
+    Private Sub ReplayBinFiles(args As String())
         ' The first three command-line arguments are dropped and the rest are treated as log
         ' files. Files are opened using the current compression mode, so it must match the mode
         ' they were written with.
         Thread.Sleep(1000)
         _reader = New FlowReader()
 
-        Dim files As New List(Of String)(Environment.GetCommandLineArgs())
+        Dim files As New List(Of String)(args)
         files.RemoveAt(0)
         files.RemoveAt(0)
         files.RemoveAt(0)
@@ -290,7 +297,7 @@ Public NotInheritable Class FlowCollector2
                         Dim addressBytes As Byte() = reader.ReadBytes(addressLength)
                         Dim dataLength As Integer = reader.ReadInt32()
                         Dim data As Byte() = reader.ReadBytes(dataLength)
-                        If data Is Nothing Then
+                        If data.Length < dataLength Then
                             Exit Do
                         End If
 
@@ -352,12 +359,18 @@ Public NotInheritable Class FlowCollector2
         End Select
 
         PathHelpers.EnsurePathExists(GetConfig().BinLogPath)
-        Return Path.Combine(GetConfig().BinLogPath, String.Format(format, GetServiceID(), DateTime.Now.ToString(StringTable.GetString(1658659717))))
+        Dim stamp As String = DateTime.Now.ToString(StringTable.GetString(1658659717))
+        Dim fileName As String = Path.Combine(GetConfig().BinLogPath, String.Format(format, GetServiceID(), stamp))
+        ' A name already taken (e.g. a rotation within the stamp's resolution) gets a counter.
+        For i As Integer = 1 To Integer.MaxValue
+            If Not File.Exists(fileName) Then Exit For
+            fileName = Path.Combine(GetConfig().BinLogPath, String.Format(format, GetServiceID(), stamp & "_" & i))
+        Next
+        Return fileName
     End Function
 
     ''' <summary>
-    ''' Resets _binFileSize for the new file. OpenOrCreate does not truncate, so reusing an existing
-    ''' name overwrites it from the start and keeps any longer tail.
+    ''' Resets _binFileSize for the new file.
     ''' </summary>
     Private Function OpenBinStream(oldStream As Stream, ByRef fileName As String) As Stream
         If oldStream IsNot Nothing Then

@@ -21,7 +21,7 @@ Public Structure FlowKey
         Dim value As Byte
         For Each value In Bytes
             ' For bytes {1, 2}: 0*31 Xor 1 = 1, then 1*31 Xor 2 = 29.
-            hash = hash * 31 Xor value
+            hash = CInt((CLng(hash) * 31 Xor value) And &H7FFFFFFFL)
         Next
         Return hash
     End Function

@@ -216,6 +216,7 @@ Public NotInheritable Class IpFlowCollectorService
       If configuration.AggregateType = AggregatorTypeEnum.AggregateOnWrite Then
         _configurationStore = New ConfigurationStore()
         _configurationStore.LoadFromDisk(String.Empty)
+        _MemorySizeTimer.Start()
         ' Same nonzero-means-failure rule as the hourly timer; the service keeps running until the
         ' scheduled exit.
         If CInt(_configurationStore.GetConfigSection()) <> 0 Then
@@ -274,8 +275,12 @@ Public NotInheritable Class IpFlowCollectorService
   ''' </summary>
   ''' <remarks></remarks>
   Protected Overrides Sub OnPause()
-    ' Asks the service manager for 3,000 ms of extra time to stop both processors.
-    RequestAdditionalTime(1000 * 3)
+    ' Asks the service manager for 3,000 ms of extra time to stop both processors (Mono's host
+    ' does not implement the request).
+    Try
+      RequestAdditionalTime(1000 * 3)
+    Catch ex As NotImplementedException
+    End Try
     ' No Try here, so an exception from either Stop propagates to the service manager.
     _BinProcessor.Stop()
     _FlowAggregator.Stop()
@@ -338,7 +343,9 @@ Public NotInheritable Class IpFlowCollectorService
         Logger.Status(Messages.LocalizedMessage05())
       End If
       ' Replaces the aggregator with a new instance for the reloaded aggregation type.
+      _FlowAggregator.Stop()
       CreateFlowAggregator()
+      _FlowAggregator.Start()
       Logger.Status(Messages.LocalizedMessage15())
     Catch ex As Exception
       exError = ex
@@ -384,6 +391,7 @@ Public NotInheritable Class IpFlowCollectorService
 
     ' Fresh defaults, so a failed read below never keeps values from the previous load.
     configuration = New IPCollector.FlowCollectorConfig()
+    configuration.ServiceID = ServiceID
 
     Try
       'Trying to load configuration from XML

@@ -3,7 +3,7 @@ Friend Module ProgramEntry
     ''' <summary>
     ''' Entry point; console and service start-up both live in ServiceLauncher.Run.
     ''' </summary>
-    Private Sub Main(ByVal args As String())
+    Friend Sub Main(ByVal args As String())
 
         ServiceLauncher.Run(args)
 

@@ -73,7 +73,7 @@ Public NotInheritable Class RateTable
 
                     If elem.GetTimestamp() <= ptime Then
                         If elem.GetSequence() = prange AndAlso elem.GetCode() = Me.pr_actualFreq Then
-                            Me.slip.Add(elem.GetTimestamp(), elem.GetValue())
+                            Me.slip(elem.GetTimestamp()) = elem.GetValue()
                         End If
                     End If
                 Next

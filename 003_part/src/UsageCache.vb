@@ -44,6 +44,7 @@ Public NotInheritable Class UsageCache
         End If
 
         Using _conn As New SqlConnection(ConnectionString)
+            _conn.Open()
             Dim SqlCm As SqlCommand = ProcedureCommandFactory.CreateStoredProcedureCommand(_conn, "GetPrice", True)
             SqlCm.Parameters("@flowexporterID").Value = flowexporterID
             SqlCm.Parameters("@reportid").Value = reportID
@@ -65,7 +66,7 @@ Public NotInheritable Class UsageCache
 
             ' A null @Price or @partprice leaves that value at 0, but the record is still cached.
             If Not SqlCm.Parameters("@Price").Value Is DBNull.Value AndAlso Not SqlCm.Parameters("@Price").Value Is Nothing Then
-                price = DirectCast(SqlCm.Parameters("@Price").Value, ULong)
+                price = CULng(SqlCm.Parameters("@Price").Value)
             End If
 
             Dim parprice As Decimal = 0
@@ -96,6 +97,7 @@ Public NotInheritable Class UsageCache
             End If
 
             Using _conn As New SqlConnection(ConnectionString)
+                _conn.Open()
                 Dim SqlCm As SqlCommand = ProcedureCommandFactory.CreateStoredProcedureCommand(_conn, "GetPrice", True)
                 SqlCm.Parameters("@flowexporterID").Value = flowexporterID
                 SqlCm.Parameters("@reportid").Value = reportID
@@ -105,7 +107,7 @@ Public NotInheritable Class UsageCache
 
                 Dim priceID As Integer = DirectCast(SqlCm.Parameters(0).Value, Integer)
                 Dim parprice As Decimal = DirectCast(SqlCm.Parameters("@partprice").Value, Decimal)
-                Dim price As ULong = DirectCast(SqlCm.Parameters("@Price").Value, ULong)
+                Dim price As ULong = CULng(SqlCm.Parameters("@Price").Value)
 
                 _products.Add(key, New RateRecord(priceID, flowexporterID, reportID, parprice, reportdate, enddate, price))
                 Return parprice
