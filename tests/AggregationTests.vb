@@ -174,7 +174,7 @@ Public Class AggregationTests
             Assert.True(WaitFor(Function()
                                     flows.AddRecord(Rec("10.0.0.2", "10.0.0.9", 1, 1))
                                     Return CInt(MySql(String.Format("SELECT COUNT(*) FROM {0} WHERE IPV4_SRC_ADDR='10.0.0.2'", table))) > 0
-                                End Function, 75000))
+                                End Function, 130000))
         Finally
             proxy.Stop()
         End Try

@@ -149,4 +149,194 @@ Public Class AppletsTests
              End Sub)
     End Sub
 
+    ' G3: the log viewer shows and follows the log the services applet links to, clears it after
+    ' asking, finds text; a log in a missing folder shows the code's message.
+    <Fact>
+    Public Sub LogViewerFollowsAndClearsTheServiceLog()
+        UseScStandIn()
+        Dim host As New Host
+        host.Options(OptionKeys.ServiceBaseName) = "no-such-folder/x"
+        Dim applet As ServicesLogEdit = Nothing
+        OnUi(Sub()
+                 Dim services As New ServicesController
+                 services.Init(host)
+                 services.Show(StringTable.GetString(1695753927))
+                 Click(services.lnkShowLog)
+                 CType(services, IManagementApplet).Hide()
+             End Sub)
+        ' Without a profile the node key is the log's base name.
+        Dim key As String = host.Selected
+        Dim folder As String = CollectorCommonPath.GetCollectorCommonFolder()
+        Directory.CreateDirectory(folder)
+        Dim log As String = Path.Combine(folder, key & ProtocolLogKeys.LogFileTypeTag)
+        File.WriteAllText(log, "line one" & vbLf)
+        OnUi(Sub()
+                 applet = New ServicesLogEdit
+                 _ui.Controls.Add(applet)
+                 applet.Init(host)
+                 Assert.True(applet.CanProcess(key))
+                 applet.Show(key)
+                 Assert.Contains("line one", applet.txtLog.Text)
+                 Assert.Contains(ToolbarKeys.ClearLog, host.Buttons)
+             End Sub)
+        File.AppendAllText(log, "line two" & vbLf)
+        Assert.True(WaitFor(Function() applet.txtLog.Text.Contains("line two")))
+        OnUi(Sub()
+                 Assert.DoesNotContain(vbNullChar, applet.txtLog.Text)
+                 WithDialogs(Answer(DialogResult.Yes), Sub() applet.ToolbarPressed(ToolbarKeys.ClearLog))
+                 Assert.Single(Dialogs)
+                 Assert.EndsWith("Log cleared." & vbCrLf, File.ReadAllText(log))
+                 Assert.DoesNotContain("line one", applet.txtLog.Text)
+                 applet.mnuPopupFind.PerformClick()
+                 Assert.Contains(Application.OpenForms.Cast(Of Form), Function(f) f.GetType().Name = "frmFind")
+                 Application.OpenForms.Cast(Of Form).First(Function(f) f.GetType().Name = "frmFind").Close()
+                 CType(applet, IManagementApplet).Hide()
+                 Assert.Empty(host.Buttons)
+                 WithDialogs(Answer(DialogResult.OK), Sub() applet.Show(TreeKeys.ClientLog))
+                 Assert.Empty(Dialogs)
+                 Assert.True(applet.lblNoInfo.Visible)
+                 Assert.StartsWith("The log file can't be read.", applet.lblNoInfo.Text)
+                 _ui.Controls.Remove(applet)
+             End Sub)
+    End Sub
+
+    ' G4: the collector settings applet edits and saves the service's configuration, signals the
+    ' reload on its pipe and reads the same values back; a port key that isn't a digit is refused.
+    <Fact>
+    Public Sub CollectorSettingsSaveSignalsAndReadBack()
+        UseScStandIn()
+        Dim host As New Host
+        host.Options("IPCollector") = "applets-test"
+        ' Another editor's part of the file must survive the save.
+        SerializeExtensions.Serializer.ToXMLFile(New FlowCollectorConfig With {.AggregatorSpecialOptions = "kept"}, ConfigFile("applets-test"))
+        Dim received As String = Nothing
+        Dim pipe As New NamedPipes.Server With {.PipeName = "IPCollectorV5.applets-test"}
+        AddHandler pipe.MessageReceived, Sub(c, m) received = m
+        pipe.Start()
+        OnUi(Sub()
+                 Dim applet As New IPCollectorEdit
+                 _ui.Controls.Add(applet)
+                 applet.Init(host)
+                 Assert.True(applet.CanProcess("IPFIX"))
+                 applet.Show("IPFIX")
+                 Assert.True(TypeKey(applet.txtPort, "x"c))
+                 Assert.False(TypeKey(applet.txtPort, "5"c))
+                 applet.txtPort.Text = "2055,9995"
+                 applet.txtMaxLogSize.Text = "2.5"
+                 applet.cmbCompressionMode.SelectedItem = FlowCollectorConfig.CompressionModeEnum.GZip
+                 applet.chkRespectTimeZone.Checked = True
+                 WithDialogs(Sub(f)
+                                 CType(f, frmExporterEdit).txtAddress.Text = "10.0.0.1"
+                                 CType(f, frmExporterEdit).cmdOK.PerformClick()
+                             End Sub, Sub() applet.cmdAdd.PerformClick())
+                 WithDialogs(Answer(DialogResult.Cancel), Sub() Click(applet.lnkConfigureSQL))
+                 Assert.Equal("SQLConnectDialog", Dialogs.Single().GetType().Name)
+                 applet.ToolbarPressed("NODE_RELOADCERT")
+                 CType(applet, IManagementApplet).Hide()
+                 _ui.Controls.Remove(applet)
+             End Sub)
+        Dim saved = SerializeExtensions.Serializer.FromXMLFile(New FlowCollectorConfig, ConfigFile("applets-test"))
+        Assert.Equal("2055,9995", saved.Ports)
+        Assert.Equal(2621440L, saved.MaxBinFileSize)
+        Assert.Equal("10.0.0.1", saved.FlowSources.Single().Address)
+        Assert.Equal("kept", saved.AggregatorSpecialOptions)
+        For i As Integer = 1 To 50
+            If received IsNot Nothing Then Exit For
+            Thread.Sleep(100)
+        Next
+        pipe.Stop()
+        Assert.Equal("129", received)
+        OnUi(Sub()
+                 Dim again As New IPCollectorEdit
+                 again.Init(host)
+                 again.Show("IPFIX")
+                 Assert.Equal("2.5", again.txtMaxLogSize.Text)
+                 Assert.Equal(FlowCollectorConfig.CompressionModeEnum.GZip, again.cmbCompressionMode.SelectedItem)
+                 Assert.True(again.chkRespectTimeZone.Checked)
+                 Assert.Equal("10.0.0.1", again.FlowSources.Items(0).Text)
+                 Assert.True(again.FlowSources.Items(0).Checked)
+                 CType(again, IManagementApplet).Hide()
+             End Sub)
+        Assert.Empty(host.Buttons)
+    End Sub
+
+    ' G5: the aggregation applet lists the fields, checks the configured key fields, applies the
+    ' checked fields and the interval to the service's configuration and signals the reload.
+    <Fact>
+    Public Sub AggregationAppliesCheckedFields()
+        Dim catalogue As String = Path.Combine(Application.StartupPath, "ConfigFiles")
+        Directory.CreateDirectory(catalogue)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ConfigFiles", "Aggregation.xml"), Path.Combine(catalogue, "Aggregation.xml"), True)
+        Dim host As New Host
+        host.Options("IPCollector") = "applets-test5"
+        Dim options As New FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration
+        options.AggregateKeyFields.Add("IPV4_SRC_ADDR")
+        SerializeExtensions.Serializer.ToXMLFile(New FlowCollectorConfig With {.DatabaseFlushInterval = 5000, .Ports = "9999",
+            .AggregatorSpecialOptions = SerializeExtensions.Serializer.ToXML(options)}, ConfigFile("applets-test5"))
+        Dim received As String = Nothing
+        Dim pipe As New NamedPipes.Server With {.PipeName = "FlowCollector ComponentSelected"}
+        AddHandler pipe.MessageReceived, Sub(c, m) received = m
+        pipe.Start()
+        OnUi(Sub()
+                 Dim applet As New AggregatorEdit
+                 _ui.Controls.Add(applet)
+                 applet.Init(host)
+                 Assert.True(applet.CanProcess(ADMINISTRATION_AGGREGATION))
+                 applet.Show(ADMINISTRATION_AGGREGATION)
+                 Dim items = applet.Controls.OfType(Of ListView)().Single().Items.Cast(Of ListViewItem)()
+                 Assert.True(items.Count() > 10)
+                 Assert.Equal({"IPV4_SRC_ADDR"}, items.Where(Function(i) i.Checked).Select(Function(i) i.SubItems(1).Text))
+                 Assert.Equal("5000", applet.txtDatabaseSaveInterval.Text)
+                 items.First(Function(i) i.SubItems(1).Text = "IPV4_DST_ADDR").Checked = True
+                 applet.txtDatabaseSaveInterval.Text = "10000"
+                 applet.ToolbarPressed(STR_APPLY)
+                 CType(applet, IManagementApplet).Hide()
+                 _ui.Controls.Remove(applet)
+             End Sub)
+        Dim saved = SerializeExtensions.Serializer.FromXMLFile(New FlowCollectorConfig, ConfigFile("applets-test5"))
+        Assert.Equal(10000, saved.DatabaseFlushInterval)
+        Assert.Equal("9999", saved.Ports)
+        Assert.Equal({"IPV4_SRC_ADDR", "IPV4_DST_ADDR"}, SerializeExtensions.Serializer.FromXML(options, saved.AggregatorSpecialOptions).AggregateKeyFields)
+        For i As Integer = 1 To 50
+            If received IsNot Nothing Then Exit For
+            Thread.Sleep(100)
+        Next
+        pipe.Stop()
+        Assert.Equal("129", received)
+        Assert.Empty(host.Buttons)
+    End Sub
+
+    ' Each tree key is taken by one applet only, so the host shows the one meant.
+    <Fact>
+    Public Sub EachTreeKeyHasOneApplet()
+        OnUi(Sub()
+                 Dim applets As IManagementApplet() = {New ServicesController, New ServicesLogEdit, New IPCollectorEdit, New AggregatorEdit}
+                 For Each key As String In {StringTable.GetString(1695754017), StringTable.GetString(1695753927), StringTable.GetString(1695754038),
+                                            StringTable.GetString(1695753943), StringTable.GetString(1695750492) & StringTable.GetString(1695753721),
+                                            TreeKeys.ServerLog, TreeKeys.ClientLog, TreeKeys.AdmServicesLog, "IPFIX", ADMINISTRATION_AGGREGATION}
+                     Assert.Single(applets, Function(a) a.CanProcess(key))
+                 Next
+             End Sub)
+    End Sub
+
+    ' The sc stand-in runs the collector service; ServiceInstallerAPI sees each state change.
+    <Fact>
+    Public Sub ScStandInStatesThroughServiceInstallerApi()
+        UseScStandIn()
+        SerializeExtensions.Serializer.ToXMLFile(New FlowCollectorConfig With {.Ports = "29555"}, ConfigFile("applets-svc"))
+        Dim binPath As String = """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "App.exe") & """ applets-svc"
+        Assert.Equal(CType(-1, ServiceControllerStatus), ServiceInstallerAPI.ServiceStatus("applets-svc"))
+        Assert.True(ServiceInstallerAPI.InstallService(binPath, "applets-svc", "Collector", Nothing, Nothing, Nothing))
+        Assert.False(ServiceInstallerAPI.InstallService(binPath, "applets-svc", "Collector", Nothing, Nothing, Nothing))
+        Assert.Equal(ServiceControllerStatus.Stopped, ServiceInstallerAPI.ServiceStatus("applets-svc"))
+        Assert.Equal("LocalSystem", ServiceInstallerAPI.GetServiceUsername("applets-svc"))
+        ServiceInstallerAPI.StartService("applets-svc")
+        Assert.True(ServiceInstallerAPI.IsServiceRunning("applets-svc"))
+        Assert.Throws(Of InvalidOperationException)(Sub() ServiceInstallerAPI.StartService("applets-svc"))
+        ServiceInstallerAPI.StopService("applets-svc")
+        Assert.Equal(ServiceControllerStatus.Stopped, ServiceInstallerAPI.ServiceStatus("applets-svc"))
+        Assert.True(ServiceInstallerAPI.UnInstallService("applets-svc"))
+        Assert.False(ServiceInstallerAPI.IsServiceInstalled("applets-svc"))
+    End Sub
+
 End Class

@@ -97,7 +97,7 @@ Public Class StorageReportTests
     End Function
 
     <Fact>
-    Public Sub StorageAppletTestsCreatesAndSavesMySqlStorage()
+    Public Sub StorageAppletConnectsCreatesAndSavesMySqlStorage()
         Using server As New MySqlConnection("server=127.0.0.1;user id=flow;password=flow")
             server.Open()
             Call New MySqlCommand("CREATE DATABASE IF NOT EXISTS flowtest", server).ExecuteNonQuery()
@@ -129,11 +129,8 @@ Public Class StorageReportTests
             ' The table form runs its hidden CREATE TABLE on the server and stays open on its error.
             Dim said = Answering(AddressOf Field(Of Button)(applet, "btnMyTableRefresh").PerformClick,
                                  Sub(f)
-                                     If f.Tag Is Nothing Then
-                                         f.Tag = 1
-                                         Field(Of TextBox)(f, "txtTableName").Text = "flows"
-                                         Field(Of Button)(f, "btnOK").PerformClick()
-                                     End If
+                                     Field(Of TextBox)(f, "txtTableName").Text = "flows"
+                                     Field(Of Button)(f, "btnOK").PerformClick()
                                      f.Close()
                                  End Sub)
             Assert.Equal({UiStrings.GetResourceString06()}, said)
@@ -151,6 +148,7 @@ Public Class StorageReportTests
             Assert.Equal(EnumStorageType.MySqlDatabase, saved.Type)
             Assert.Equal("flows", saved.TargetTableName)
             Assert.Equal(12, saved.Fields.Count)
+            Assert.Equal("ipv4Address1690998714IPV4_SRC_ADDR", saved.Fields(0))
             Assert.Equal(New MySqlConnectionStringBuilder(MySqlStorage).ConnectionString, saved.ConnectionString)
         Finally
             main.Close()

@@ -196,10 +196,10 @@ Public Class SQLLogin
         Dim csDecrypt As CryptoStream = New CryptoStream(msDecrypt, aesAlg.CreateDecryptor(rfc.GetBytes(aesAlg.KeySize / 8), rfc.GetBytes(aesAlg.BlockSize / 8)), CryptoStreamMode.Read)
 
         Dim fromEncrypt As Byte() = New Byte(encryptedBytes.Length) {}
-        csDecrypt.Read(fromEncrypt, 0, encryptedBytes.Length)
+        Dim decrypted As Integer = csDecrypt.Read(fromEncrypt, 0, encryptedBytes.Length)
         csDecrypt.Close()
         msDecrypt.Close()
-        Return System.Text.Encoding.UTF8.GetString(fromEncrypt)
+        Return System.Text.Encoding.UTF8.GetString(fromEncrypt, 0, decrypted)
 
     End Function
 

@@ -75,6 +75,9 @@ Public NotInheritable Class MainForm
         Select Case name
             Case "DebugMode"
                 Return "NO"
+            Case "IPCollector"
+                ' The collector service's default id (its configuration is <id>.v3.xml).
+                Return "FlowCollector"
             Case Else
                 Return String.Empty
         End Select

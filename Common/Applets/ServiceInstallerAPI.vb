@@ -96,7 +96,7 @@ Namespace QuataRo.Shared.Components
         Public Shared Sub ServiceSendSignal(ByVal name As String, ByVal code As Integer)
             Try
                 NamedPipes.Server.Send(name, code.ToString())
-            Catch ex As Exception When TypeOf ex Is TimeoutException OrElse TypeOf ex Is IO.IOException
+            Catch ex As Exception When TypeOf ex Is System.TimeoutException OrElse TypeOf ex Is IO.IOException
             End Try
         End Sub
 

@@ -38,7 +38,7 @@ Namespace IPCollector
     Public RespectTimeZone As Boolean
     Public MaxBinFileSize As Long = 10485760
     Public MaxRecordsInBuffer As Integer = 10000
-    Public DatabaseFlushInterval As Integer = 60
+    Public DatabaseFlushInterval As Integer = 60000
     Public Filter As String = String.Empty
     Public AggregatorSpecialOptions As String = String.Empty
     Public FlowSources As New List(Of FlowSource)
