@@ -7,6 +7,7 @@ Imports IPCollector
 Imports QuataRo.Shared.Components
 
 Public Class AppletsTests
+    Implements IDisposable
 
     ''' <summary>A host as MainForm is one: options it doesn't know are empty.</summary>
     Private Class Host
@@ -33,6 +34,12 @@ Public Class AppletsTests
 
     Private Shared _ui As Form
     Private Shared ReadOnly Dialogs As New List(Of Form)
+
+    ''' <summary>Ends the UI thread after each test, so no message loop outlives the class.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _ui IsNot Nothing Then _ui.Invoke(Sub() _ui.Close())
+        _ui = Nothing
+    End Sub
 
     ''' <summary>Runs the action on one UI thread shared by these tests.</summary>
     Private Shared Sub OnUi(action As Action)
