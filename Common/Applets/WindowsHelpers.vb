@@ -38,7 +38,7 @@ Public Module WindowsHelpers
         startInfo.UseShellExecute = True
         startInfo.WorkingDirectory = Environment.CurrentDirectory
         startInfo.FileName = Application.ExecutablePath
-        startInfo.Verb = ""
+        startInfo.Verb = "runas"
         Try
             Process.Start(startInfo)
         Catch ex As System.ComponentModel.Win32Exception
