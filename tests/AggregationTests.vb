@@ -21,8 +21,8 @@ Public Class AggregationTests
         Dim r As New FlowRecord With {.FlowExporter = IPAddress.Loopback}
         r.Fields(TemplateType.IPV4_SRC_ADDR) = IPAddress.Parse(src).GetAddressBytes()
         r.Fields(TemplateType.IPV4_DST_ADDR) = IPAddress.Parse(dst).GetAddressBytes()
-        r.inBytes = bytes
-        r.InPKTS = pkts
+        r.Fields(TemplateType.IN_BYTES) = BitConverter.GetBytes(bytes).Reverse().ToArray()
+        r.Fields(TemplateType.IN_PKTS) = BitConverter.GetBytes(pkts).Reverse().ToArray()
         Return r
     End Function
 
@@ -210,21 +210,6 @@ Public Class AggregationTests
     End Sub
 
     <Fact>
-    Public Sub TcpJob_EachBroadcastReachesClientsAsALine()
-        Dim port = FreePort()
-        Dim broadcaster As New TcpBroadcaster(port)
-        broadcaster.StartAccepting()
-        Using client As New TcpClient("127.0.0.1", port), reader As New StreamReader(client.GetStream())
-            Thread.Sleep(500)
-            broadcaster.Broadcast("first")
-            broadcaster.Broadcast("second")
-            Assert.Equal("first", reader.ReadLine())
-            Assert.Equal("second", reader.ReadLine())
-        End Using
-        broadcaster.StopAccepting()
-    End Sub
-
-    <Fact>
     Public Sub PureClasses_GiveWhatTheirCommentsSay()
         ' BuildSlices: start 100, duration 60, samples 110 (0.5), 130 (0.8), 200 (0.3).
         Dim loader As New FlowRecordLoader
@@ -252,7 +237,7 @@ Public Class AggregationTests
         Dim from = Rec("10.0.0.1", "10.0.0.9", &H20, 2)
         from.Fields(TemplateType.FIRST_SWITCHED) = {0, 0, 0, 40}
         from.Fields(TemplateType.LAST_SWITCHED) = {0, 0, 0, 55}
-        from.outBytes = 9
+        from.Fields(TemplateType.OUT_BYTES) = {9}
         AggregateProcessor.Aggregate(into, from)
         Assert.Equal(&H100000010L, into.inBytes)
         Assert.Equal(3L, into.InPKTS)

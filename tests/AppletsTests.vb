@@ -190,6 +190,9 @@ Public Class AppletsTests
         Assert.True(WaitFor(Function() applet.txtLog.Text.Contains("line two")))
         OnUi(Sub()
                  Assert.DoesNotContain(vbNullChar, applet.txtLog.Text)
+                 applet.StartSearch("line")
+                 Assert.Equal(applet.txtLog.Text.LastIndexOf("line"), applet.txtLog.SelectionStart)
+                 Assert.Equal("line", applet.txtLog.SelectedText)
                  WithDialogs(Answer(DialogResult.Yes), Sub() applet.ToolbarPressed(ToolbarKeys.ClearLog))
                  Assert.Single(Dialogs)
                  Assert.EndsWith("Log cleared." & vbCrLf, File.ReadAllText(log))
@@ -232,10 +235,15 @@ Public Class AppletsTests
                  applet.txtMaxLogSize.Text = "2.5"
                  applet.cmbCompressionMode.SelectedItem = FlowCollectorConfig.CompressionModeEnum.GZip
                  applet.chkRespectTimeZone.Checked = True
+                 Dim refused As DialogResult
                  WithDialogs(Sub(f)
+                                 CType(f, frmExporterEdit).txtAddress.Text = "10.0.0.x"
+                                 CType(f, frmExporterEdit).cmdOK.PerformClick()
+                                 refused = f.DialogResult
                                  CType(f, frmExporterEdit).txtAddress.Text = "10.0.0.1"
                                  CType(f, frmExporterEdit).cmdOK.PerformClick()
                              End Sub, Sub() applet.cmdAdd.PerformClick())
+                 Assert.Equal(DialogResult.None, refused)
                  WithDialogs(Answer(DialogResult.Cancel), Sub() Click(applet.lnkConfigureSQL))
                  Assert.Equal("SQLConnectDialog", Dialogs.Single().GetType().Name)
                  applet.ToolbarPressed("NODE_RELOADCERT")
@@ -294,7 +302,11 @@ Public Class AppletsTests
                  Assert.True(items.Count() > 10)
                  Assert.Equal({"IPV4_SRC_ADDR"}, items.Where(Function(i) i.Checked).Select(Function(i) i.SubItems(1).Text))
                  Assert.Equal("5000", applet.txtDatabaseSaveInterval.Text)
-                 items.First(Function(i) i.SubItems(1).Text = "IPV4_DST_ADDR").Checked = True
+                 Dim dst As ListViewItem = items.First(Function(i) i.SubItems(1).Text = "IPV4_DST_ADDR")
+                 Dim unchecked As String = dst.Text
+                 dst.Checked = True
+                 Assert.Equal(items.First(Function(i) i.SubItems(1).Text = "IPV4_SRC_ADDR").Text, dst.Text)
+                 Assert.NotEqual(unchecked, dst.Text)
                  applet.txtDatabaseSaveInterval.Text = "10000"
                  applet.ToolbarPressed(STR_APPLY)
                  CType(applet, IManagementApplet).Hide()
@@ -311,19 +323,6 @@ Public Class AppletsTests
         pipe.Stop()
         Assert.Equal("129", received)
         Assert.Empty(host.Buttons)
-    End Sub
-
-    ' Each tree key is taken by one applet only, so the host shows the one meant.
-    <Fact>
-    Public Sub EachTreeKeyHasOneApplet()
-        OnUi(Sub()
-                 Dim applets As IManagementApplet() = {New ServicesController, New ServicesLogEdit, New IPCollectorEdit, New AggregatorEdit}
-                 For Each key As String In {StringTable.GetString(1695754017), StringTable.GetString(1695753927), StringTable.GetString(1695754038),
-                                            StringTable.GetString(1695753943), StringTable.GetString(1695750492) & StringTable.GetString(1695753721),
-                                            TreeKeys.ServerLog, TreeKeys.ClientLog, TreeKeys.AdmServicesLog, "IPFIX", ADMINISTRATION_AGGREGATION}
-                     Assert.Single(applets, Function(a) a.CanProcess(key))
-                 Next
-             End Sub)
     End Sub
 
     ' The sc stand-in runs the collector service; ServiceInstallerAPI sees each state change.

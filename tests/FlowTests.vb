@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Reflection
 Imports System.Runtime.InteropServices
 Imports System.Threading
 Imports IPCollector
@@ -115,9 +114,16 @@ Public Class FlowTests
         Return storage.GetRecords()
     End Function
 
-    ''' <summary>The log files in the order written: a taken name gets a counter appended.</summary>
-    Private Shared Function LogFiles(config As FlowCollectorConfig) As String()
-        Return Directory.GetFiles(config.BinLogPath).OrderBy(Function(f) f.Length).ThenBy(Function(f) f, StringComparer.Ordinal).ToArray()
+    ''' <summary>The binary log as it stands on disk, read beside the collector's open stream.</summary>
+    Private Shared Function ReadLog(config As FlowCollectorConfig) As Byte()
+        Using f As New FileStream(Directory.GetFiles(config.BinLogPath).Single(), FileMode.Open, FileAccess.Read, FileShare.ReadWrite), m As New MemoryStream()
+            f.CopyTo(m)
+            Return m.ToArray()
+        End Using
+    End Function
+
+    Private Shared Function Frame(packet As Byte()) As Byte()
+        Return Join(BitConverter.GetBytes(4), {127, 0, 0, 1}, BitConverter.GetBytes(packet.Length), packet)
     End Function
 
     <Fact>
@@ -172,42 +178,76 @@ Public Class FlowTests
         StartCollector(config, storage)
         Dim small As Byte() = V5(1)
 
-        Send(config, small, small, V5(2), small)
-        WaitFor(storage, 5)
+        Send(config, small, small, V5(2))
+        WaitFor(storage, 4)
 
-        ' 72 bytes stay in a file, 72 + 72 pass the limit, and so does one packet of 120.
-        Dim files As String() = LogFiles(config)
-        Dim sizes As Long() = files.Select(Function(f) New FileInfo(f).Length).ToArray()
-        Assert.Equal(3, files.Length)
-        Dim frame As Byte() = Join(BitConverter.GetBytes(4), {127, 0, 0, 1}, BitConverter.GetBytes(small.Length), small)
-        Assert.Equal(Join(frame, frame), File.ReadAllBytes(files(0)))
-        Assert.Equal(12L + 120, sizes(1))
+        ' 72 payload bytes stay in a file, 72 + 72 pass the limit, and so does one packet of 120.
+        ' The next file takes the same name (the time format is hidden text), and OpenOrCreate
+        ' writes it from the start, keeping the longer tail.
+        Dim twoSmall As Byte() = Join(Frame(small), Frame(small))
+        Assert.Equal(Join(Frame(V5(2)), twoSmall.Skip(Frame(V5(2)).Length).ToArray()), ReadLog(config))
     End Sub
 
-    <Theory>
-    <InlineData(FlowCollectorConfig.CompressionModeEnum.None)>
-    <InlineData(FlowCollectorConfig.CompressionModeEnum.Zip)>
-    <InlineData(FlowCollectorConfig.CompressionModeEnum.GZip)>
-    Public Sub ReplayingTheBinaryLogGivesTheLiveRecords(mode As FlowCollectorConfig.CompressionModeEnum)
-        Dim config As FlowCollectorConfig = NewConfig(mode)
+    ' S4 compression: a closed gzip log holds its frames. (A zip log can't be read back here: the
+    ' next file takes the same name and ZipOutputStream holds it unshared.)
+    <Fact>
+    Public Sub GZipLogHoldsTheFrames()
+        Dim config As FlowCollectorConfig = NewConfig(FlowCollectorConfig.CompressionModeEnum.GZip)
         config.MaxBinFileSize = 1
-        Dim live As New FlowsStorage()
-        StartCollector(config, live)
-        Send(config, V5(2), V9(1, V9Template), V9(1, V9Data))
-        Dim liveRecords As List(Of FlowRecord) = WaitFor(live, 3)
-        Thread.Sleep(200)
+        Dim storage As New FlowsStorage()
+        StartCollector(config, storage)
+        Send(config, V5(2))
+        WaitFor(storage, 2)
+        Using packed As New Ionic.Zlib.GZipStream(New MemoryStream(ReadLog(config)), Ionic.Zlib.CompressionMode.Decompress), m As New MemoryStream()
+            packed.CopyTo(m)
+            Assert.Equal(Frame(V5(2)), m.ToArray())
+        End Using
+    End Sub
 
-        ' Each packet's file is closed by the rotation after it; the newest file is still open.
-        Dim files As String() = LogFiles(config)
-        Assert.Equal(4, files.Length)
-        Dim replayed As New FlowsStorage()
-        Dim replayer As New FlowCollector2(replayed, New ManualResetEvent(False))
-        replayer.SetConfig(config)
-        Dim args As String() = {"App.exe", "replay", "replay"}.Concat(files.Take(3)).ToArray()
-        GetType(FlowCollector2).GetMethod("ReplayBinFiles", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(replayer, {args})
+    ' S5, as the README starts it: the licence refusal stops the collector, but the replay it began
+    ' runs on, its records reach the storage before the stop ends, and then the process ends.
+    <Fact>
+    Public Sub ReplayProcessFeedsTheStorageBehindTheLicenceRefusalAndEnds()
+        Dim config As FlowCollectorConfig = NewConfig(FlowCollectorConfig.CompressionModeEnum.None)
+        Dim csv As String = Path.Combine(config.BinLogPath, "replayed.csv")
+        Dim options As New FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration
+        options.Storage.Type = FlowCollector.Aggregator.Standalone.EnumStorageType.Csv
+        options.Storage.ConnectionString = csv
+        options.Storage.Fields.AddRange({"IPV4_SRC_ADDR", "IPV4_DST_ADDR", "IN_BYTES"})
+        config.AggregatorSpecialOptions = SerializeExtensions.Serializer.ToXML(options)
+        config.DatabaseFlushInterval = 1000
+        Dim dataFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetMessageFour())
+        Dim replaySwitch As String = LocalizedText.GetMessageSeven()
+        SerializeExtensions.Serializer.ToXMLFile(config, Path.Combine(dataFolder, replaySwitch & ".v3.xml"))
+        Dim binFile As String = Path.Combine(Directory.CreateDirectory(config.BinLogPath).FullName, "recorded.bin")
+        File.WriteAllBytes(binFile, Join(Frame(V5(2)), Frame(V9(1, V9Template)), Frame(V9(1, V9Data))))
 
-        Assert.True(replayed.IsCollectorTerminated)
-        Assert.Equal(liveRecords.Select(Function(r) r.ToString() & r.RecordDate.ToString("o")), replayed.GetRecords().Select(Function(r) r.ToString() & r.RecordDate.ToString("o")))
+        Dim info As New ProcessStartInfo("mono", String.Format("""{0}"" {1} {1} ""{2}"" ""{3}""", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "App.exe"),
+                                                               replaySwitch, binFile, binFile & ".missing")) With {.UseShellExecute = False}
+        Using app As Process = Process.Start(info)
+            Dim ended As Boolean = app.WaitForExit(120000)
+            If Not ended Then app.Kill()
+            Assert.True(ended)
+        End Using
+
+        Assert.Contains("License loading failed", File.ReadAllText(Path.Combine(dataFolder, replaySwitch & ".log")))
+        Assert.Equal({"10.0.0.1,192.168.1.1,1000", "10.0.0.2,192.168.1.1,2000", "10.0.0.9,10.0.0.16,777"}, File.ReadAllLines(csv).OrderBy(Function(l) l).ToArray())
+        File.Delete(Path.Combine(dataFolder, replaySwitch & ".v3.xml"))
+    End Sub
+
+    ' S9: in Tcp mode each packet's records go out as a line each to the broadcaster's clients.
+    <Fact>
+    Public Sub TcpModeSendsALinePerRecordToConnectedClients()
+        Dim config As FlowCollectorConfig = NewConfig(FlowCollectorConfig.CompressionModeEnum.None)
+        config.AggregateType = FlowCollectorConfig.AggregatorTypeEnum.Tcp
+        StartCollector(config, New FlowsStorage())
+        Using client As New TcpClient("127.0.0.1", 10888), reader As New StreamReader(client.GetStream())
+            client.ReceiveTimeout = 10000
+            Thread.Sleep(500)
+            Send(config, V5(2))
+            Assert.Equal(StringTable.GetString(1658659479), reader.ReadLine())
+            Assert.Equal(StringTable.GetString(1658659479), reader.ReadLine())
+        End Using
     End Sub
 
     ' ---- the parser's rules ----

@@ -4,7 +4,6 @@ Imports QuataRo.FlowCollector.Protocols
 Imports QuataRo.FlowCollector.Configuration
 Imports QuataRo.Shared.Components
 Imports QuataRo.Dialogs.Shared
-Imports QuataRo.Dialogs.SQLConnect
 Imports BrightIdeasSoftware
 
 Public Class ServicesLogEdit
@@ -112,7 +111,9 @@ Public Class ServicesLogEdit
     Public Function StartSearch(ByVal SearchText As String) As Boolean Implements IManagementApplet.StartSearch
         ' A reverse search selects the last match. True is returned whether or not the text is
         ' found.
-        txtLog.Find(SearchText, RichTextBoxFinds.Reverse)
+        Dim intLoc As Integer = txtLog.Find(SearchText, RichTextBoxFinds.Reverse)
+        ' Mono's Find does not select the match, so it is selected here.
+        If intLoc >= 0 Then txtLog.Select(intLoc, SearchText.Length)
         Return True
     End Function
 

@@ -6,7 +6,6 @@ Imports IPCollector
 ''' source is handed over through txtAddress.DataSource and written back only on OK.
 ''' </summary>
 Public Class frmExporterEdit
-    Inherits Form
 
     ''' <summary>The address box; it carries the source being edited.</summary>
     Public Class SourceAddressBox
@@ -25,32 +24,6 @@ Public Class frmExporterEdit
             End Set
         End Property
     End Class
-
-    Public WithEvents txtAddress As New SourceAddressBox
-    Friend txtDescription As New TextBox
-    Friend chkActive As New CheckBox With {.Text = "Active", .AutoSize = True}
-    Friend WithEvents cmdOK As New Button With {.Text = "OK"}
-    Friend cmdCancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel}
-    Private ReadOnly _errors As New ErrorProvider
-
-    Public Sub New()
-        Text = "Flow source"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(360, 150)
-        Controls.Add(New Label With {.Text = "Address", .Location = New Point(12, 15), .AutoSize = True})
-        txtAddress.SetBounds(100, 12, 240, 20)
-        Controls.Add(New Label With {.Text = "Description", .Location = New Point(12, 45), .AutoSize = True})
-        txtDescription.SetBounds(100, 42, 240, 20)
-        chkActive.Location = New Point(100, 72)
-        cmdOK.SetBounds(184, 110, 75, 25)
-        cmdCancel.SetBounds(265, 110, 75, 25)
-        Controls.AddRange(New Control() {txtAddress, txtDescription, chkActive, cmdOK, cmdCancel})
-        AcceptButton = cmdOK
-        CancelButton = cmdCancel
-    End Sub
 
     Friend Sub ShowSource(ByVal source As FlowSource)
         txtDescription.Text = source.Description

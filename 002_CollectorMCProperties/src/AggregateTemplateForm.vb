@@ -1,6 +1,4 @@
 Imports FlowCollector.Applets
-Imports FlowCollector.Aggregator.Standalone
-Imports IPCollector
 
 Public Class AggregateTemplateForm
     Private mTableName As EnumStorageType

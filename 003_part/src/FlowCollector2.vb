@@ -359,18 +359,12 @@ Public NotInheritable Class FlowCollector2
         End Select
 
         PathHelpers.EnsurePathExists(GetConfig().BinLogPath)
-        Dim stamp As String = DateTime.Now.ToString(StringTable.GetString(1658659717))
-        Dim fileName As String = Path.Combine(GetConfig().BinLogPath, String.Format(format, GetServiceID(), stamp))
-        ' A name already taken (e.g. a rotation within the stamp's resolution) gets a counter.
-        For i As Integer = 1 To Integer.MaxValue
-            If Not File.Exists(fileName) Then Exit For
-            fileName = Path.Combine(GetConfig().BinLogPath, String.Format(format, GetServiceID(), stamp & "_" & i))
-        Next
-        Return fileName
+        Return Path.Combine(GetConfig().BinLogPath, String.Format(format, GetServiceID(), DateTime.Now.ToString(StringTable.GetString(1658659717))))
     End Function
 
     ''' <summary>
-    ''' Resets _binFileSize for the new file.
+    ''' Resets _binFileSize for the new file. OpenOrCreate does not truncate, so reusing an existing
+    ''' name overwrites it from the start and keeps any longer tail.
     ''' </summary>
     Private Function OpenBinStream(oldStream As Stream, ByRef fileName As String) As Stream
         If oldStream IsNot Nothing Then

@@ -122,40 +122,28 @@ Namespace QuataRo.FlowCollector.Protocols
             End Get
         End Property
 
-        Public Property inBytes As Long
+        Public ReadOnly Property inBytes As Long
             Get
                 Return CLng(GetNumber(TemplateType.IN_BYTES))
             End Get
-            Set(value As Long)
-                SetNumber(TemplateType.IN_BYTES, CULng(value), 8)
-            End Set
         End Property
 
-        Public Property outBytes As Long
+        Public ReadOnly Property outBytes As Long
             Get
                 Return CLng(GetNumber(TemplateType.OUT_BYTES))
             End Get
-            Set(value As Long)
-                SetNumber(TemplateType.OUT_BYTES, CULng(value), 8)
-            End Set
         End Property
 
-        Public Property InPKTS As Long
+        Public ReadOnly Property InPKTS As Long
             Get
                 Return CLng(GetNumber(TemplateType.IN_PKTS))
             End Get
-            Set(value As Long)
-                SetNumber(TemplateType.IN_PKTS, CULng(value), 8)
-            End Set
         End Property
 
-        Public Property OutPKTS As Long
+        Public ReadOnly Property OutPKTS As Long
             Get
                 Return CLng(GetNumber(TemplateType.OUT_PKTS))
             End Get
-            Set(value As Long)
-                SetNumber(TemplateType.OUT_PKTS, CULng(value), 8)
-            End Set
         End Property
 
         ''' <summary>

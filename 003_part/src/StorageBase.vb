@@ -100,10 +100,15 @@ Namespace QuataRo.FlowCollector.Storage
         Protected MustOverride Function CreateConnection(ByVal connectionString As String) As DbConnection
         Protected MustOverride Function QuoteName(ByVal name As String) As String
 
+        ''' <summary>
+        ''' The connection is kept only once Open has finished: a provider may report Open while it
+        ''' still reads the server's settings, and a flush must not use it then.
+        ''' </summary>
         Protected Overrides Sub Open()
+            Dim connection As DbConnection = CreateConnection(Properties.ConnectionString)
+            connection.Open()
             If _connection IsNot Nothing Then _connection.Dispose()
-            _connection = CreateConnection(Properties.ConnectionString)
-            _connection.Open()
+            _connection = connection
         End Sub
 
         Public Overrides ReadOnly Property State() As ConnectionState

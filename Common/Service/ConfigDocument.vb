@@ -1,5 +1,3 @@
-Imports QuataRo.Shared.Components.StringExtensions
-
 ''' <summary>
 ''' Values are kept as raw text. They are parsed only when read through the Get methods, so bad text
 ''' fails there rather than on load.

@@ -364,6 +364,11 @@ Namespace BrightIdeasSoftware
                     If p IsNot Nothing AndAlso p.CanWrite Then p.SetValue(o, wanted, Nothing)
                 End If
                 e.NewValue = If(wanted, CheckState.Checked, CheckState.Unchecked)
+                ' The row's texts may show the check state, so they are refreshed as well.
+                Dim fresh = MakeItem(o)
+                For i As Integer = 0 To Math.Min(fresh.SubItems.Count, Items(e.Index).SubItems.Count) - 1
+                    Items(e.Index).SubItems(i).Text = fresh.SubItems(i).Text
+                Next
             End If
             MyBase.OnItemCheck(e)
         End Sub
