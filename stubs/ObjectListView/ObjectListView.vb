@@ -248,17 +248,22 @@ Namespace BrightIdeasSoftware
         Public Sub RefreshObject(ByVal modelObject As Object)
             Dim item = FindItem(modelObject)
             If item Is Nothing Then Return
-            Dim fresh = MakeItem(modelObject)
             _building = True
             Try
-                For i As Integer = 0 To fresh.SubItems.Count - 1
-                    If i < item.SubItems.Count Then item.SubItems(i).Text = fresh.SubItems(i).Text Else item.SubItems.Add(fresh.SubItems(i).Text)
-                Next
-                item.Checked = fresh.Checked
+                item.Checked = RefreshTexts(item, modelObject).Checked
             Finally
                 _building = False
             End Try
         End Sub
+
+        ''' <summary>Shows the row's current texts; gives the freshly built row.</summary>
+        Private Function RefreshTexts(ByVal item As ListViewItem, ByVal modelObject As Object) As ListViewItem
+            Dim fresh = MakeItem(modelObject)
+            For i As Integer = 0 To fresh.SubItems.Count - 1
+                If i < item.SubItems.Count Then item.SubItems(i).Text = fresh.SubItems(i).Text Else item.SubItems.Add(fresh.SubItems(i).Text)
+            Next
+            Return fresh
+        End Function
 
         Public Sub SelectObject(ByVal modelObject As Object)
             SelectedItems.Clear()
@@ -365,10 +370,7 @@ Namespace BrightIdeasSoftware
                 End If
                 e.NewValue = If(wanted, CheckState.Checked, CheckState.Unchecked)
                 ' The row's texts may show the check state, so they are refreshed as well.
-                Dim fresh = MakeItem(o)
-                For i As Integer = 0 To Math.Min(fresh.SubItems.Count, Items(e.Index).SubItems.Count) - 1
-                    Items(e.Index).SubItems(i).Text = fresh.SubItems(i).Text
-                Next
+                RefreshTexts(Items(e.Index), o)
             End If
             MyBase.OnItemCheck(e)
         End Sub
