@@ -93,10 +93,10 @@ Public Class AppletsTests
         link.GetType().GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
     End Sub
 
-    Private Shared Function TypeKey(box As TextBox, c As Char) As Boolean
+    Private Shared Function TypeKey(box As TextBox, c As Char) As KeyPressEventArgs
         Dim e As New KeyPressEventArgs(c)
         box.GetType().GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {e})
-        Return e.Handled
+        Return e
     End Function
 
     Private Shared Function WaitFor(check As Func(Of Boolean)) As Boolean
@@ -150,6 +150,13 @@ Public Class AppletsTests
                  Assert.Single(Dialogs)
                  WithDialogs(Answer(DialogResult.Yes), Sub() Click(applet.lnkInstall))
                  Assert.False(ServiceInstallerAPI.IsServiceInstalled(service))
+                 ' An account entered instead of the system account is the one installed.
+                 applet.chkSystemAccount.Checked = False
+                 applet.txtUserAccount.Text = "flowuser"
+                 applet.txtUserPassword.Text = "pw"
+                 Click(applet.lnkInstall)
+                 Assert.Equal("flowuser", ServiceInstallerAPI.GetServiceUsername(service))
+                 ServiceInstallerAPI.UnInstallService(service)
                  CType(applet, IManagementApplet).Hide()
                  Assert.False(applet.tmrRefreshStatus.Enabled)
                  _ui.Controls.Remove(applet)
@@ -229,8 +236,9 @@ Public Class AppletsTests
                  applet.Init(host)
                  Assert.True(applet.CanProcess("IPFIX"))
                  applet.Show("IPFIX")
-                 Assert.True(TypeKey(applet.txtPort, "x"c))
-                 Assert.False(TypeKey(applet.txtPort, "5"c))
+                 Assert.True(TypeKey(applet.txtPort, "x"c).Handled)
+                 Assert.False(TypeKey(applet.txtPort, "5"c).Handled)
+                 Assert.Equal(ChrW(&H439), TypeKey(applet.txtLogsFolder, ChrW(&H439)).KeyChar)
                  applet.txtPort.Text = "2055,9995"
                  applet.txtMaxLogSize.Text = "2.5"
                  applet.cmbCompressionMode.SelectedItem = FlowCollectorConfig.CompressionModeEnum.GZip
@@ -246,6 +254,8 @@ Public Class AppletsTests
                  Assert.Equal(DialogResult.None, refused)
                  WithDialogs(Answer(DialogResult.Cancel), Sub() Click(applet.lnkConfigureSQL))
                  Assert.Equal("SQLConnectDialog", Dialogs.Single().GetType().Name)
+                 Dim login As New SQLLogin, salt As Byte() = New Byte(7) {}
+                 Assert.Equal("secret", login.Decode(login.Encode("secret", "key", salt), "key", salt))
                  applet.ToolbarPressed("NODE_RELOADCERT")
                  CType(applet, IManagementApplet).Hide()
                  _ui.Controls.Remove(applet)
@@ -307,6 +317,9 @@ Public Class AppletsTests
                  dst.Checked = True
                  Assert.Equal(items.First(Function(i) i.SubItems(1).Text = "IPV4_SRC_ADDR").Text, dst.Text)
                  Assert.NotEqual(unchecked, dst.Text)
+                 applet.txtDatabaseSaveInterval.Text = ""
+                 WithDialogs(Sub(f) f.Close(), Sub() applet.ToolbarPressed(STR_APPLY))
+                 Assert.Single(Dialogs)
                  applet.txtDatabaseSaveInterval.Text = "10000"
                  applet.ToolbarPressed(STR_APPLY)
                  CType(applet, IManagementApplet).Hide()

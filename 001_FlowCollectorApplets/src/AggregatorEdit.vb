@@ -345,13 +345,18 @@ Public Class AggregatorEdit
 
         'save config
         fallbackconfig.AggregatorSpecialOptions = Serializer.ToXML(Of StandaloneAggregatorConfiguration)(Config)
-        ' The interval must parse as Int32. Empty, non-numeric or out-of-range text throws here,
-        ' after the aggregator options are built but before anything is written.
-        fallbackconfig.DatabaseFlushInterval = Convert.ToInt32(txtDatabaseSaveInterval.Text)
+        ' The interval must parse as Int32. Empty, non-numeric or out-of-range text is shown to the
+        ' user, after the aggregator options are built but before anything is written.
+        Try
+            fallbackconfig.DatabaseFlushInterval = Convert.ToInt32(txtDatabaseSaveInterval.Text)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Return
+        End Try
 
         ' On a failed write the service is not signalled and the changed flag stays set.
         If Serializer.ToXMLFile(Of FlowCollectorConfig)(fallbackconfig, lastconfig) = False Then
-            MessageBox.Show(String.Format("MsgBoxE_CouldnotSaveAggregatorConfig_s", "componentname"))
+            MessageBox.Show(String.Format(ResourceText.MsgBoxE_CouldnotSaveAggregatorConfig_s, lastconfig))
             Return
         End If
 

@@ -346,7 +346,7 @@ Partial Public Class IPCollectorEdit
     Dim enc As Text.Encoding = System.Text.Encoding.Unicode
     Dim strChar As Char() = New Char(0) {}
     strChar(0) = e.KeyChar
-    Dim sDelimiter As Char = Chr(enc.GetBytes(strChar)(0))
+    Dim sDelimiter As Char = enc.GetChars(enc.GetBytes(strChar))(0)
 
     If e.KeyChar <> sDelimiter Then e.KeyChar = sDelimiter
 

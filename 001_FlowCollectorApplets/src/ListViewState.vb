@@ -28,11 +28,10 @@ Public Class ListViewState
         Dim filename As String = Path.Combine(CollectorCommonPath.GetCollectorLocalFolder(), Name & ".stat")
 
         Dim s As XmlSerializer = New XmlSerializer(GetType(ListViewState))
-        Dim reader As FileStream
         Dim state As ListViewState
-        reader = New FileStream(filename, FileMode.Open)
-        state = CType(s.Deserialize(reader), ListViewState)
-        reader.Dispose()
+        Using reader As New FileStream(filename, FileMode.Open)
+            state = CType(s.Deserialize(reader), ListViewState)
+        End Using
         Return state
     End Function
 
@@ -138,6 +137,8 @@ Public Class ListViewState
                             item.SubItems.Add(_value)
                         End If
                     Catch
+                        ' An empty cell keeps the later values in their columns.
+                        item.SubItems.Add(String.Empty)
                     End Try
                 Next
                 'Add the new item to the ListView

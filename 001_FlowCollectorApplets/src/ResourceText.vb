@@ -9,6 +9,7 @@ Friend NotInheritable Class ResourceText
     Public Shared ReadOnly Property ClearLogConfirmation As String = "Clear the log file?"
     Public Shared ReadOnly Property EmptyLogFile As String = "{0:yyyy-MM-dd HH:mm:ss} Log cleared."
     Public Shared ReadOnly Property SaveChanges As String = "Save the changes?"
+    Public Shared ReadOnly Property MsgBoxE_CouldnotSaveAggregatorConfig_s As String = "The aggregation settings could not be saved to {0}."
     Public Shared ReadOnly Property FC_MENU_SORTBY As String = "Group by '{0}'"
     Public Shared ReadOnly Property FC_MENU_GROUP_LOCK As String = "Lock grouping on '{0}'"
     Public Shared ReadOnly Property FC_MENU_SORT_ASC As String = "Sort ascending by '{0}'"

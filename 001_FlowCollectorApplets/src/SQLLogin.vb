@@ -149,7 +149,10 @@ Public Class SQLLogin
             ' If the key is missing, OpenSubKey returns Nothing and the exception is swallowed
             ' below, leaving the UI culture unchanged. A missing default value yields "English
             ' (United Kingdom)".
-            Dim LanguageKey As String = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Siemens\Tariscope 2000\BR\General", False).GetValue(String.Empty, "English (United Kingdom)", Microsoft.Win32.RegistryValueOptions.None).ToString
+            Dim LanguageKey As String
+            Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Siemens\Tariscope 2000\BR\General", False)
+                LanguageKey = key.GetValue(String.Empty, "English (United Kingdom)", Microsoft.Win32.RegistryValueOptions.None).ToString
+            End Using
 
             LanguageManager.lm().ChangeUICulture(LanguageKey)
         Catch

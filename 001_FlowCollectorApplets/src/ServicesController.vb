@@ -266,7 +266,7 @@ Public Class ServicesController
 
             logonasservice = logonasservice And WindowsAccountRights.SetLogonAsServicePrivelege(txtUserAccount.Text)
 
-            Dim retInstall As Boolean = ServiceInstallerAPI.InstallService(ServicePathDescr, Me.ServiceName, Me.ServiceTipText, Nothing, Nothing, Nothing)
+            Dim retInstall As Boolean = ServiceInstallerAPI.InstallService(ServicePathDescr, Me.ServiceName, Me.ServiceTipText, Nothing, If(chkSystemAccount.Checked, Nothing, txtUserAccount.Text), If(chkSystemAccount.Checked, Nothing, txtUserPassword.Text))
 
         End If
     End Sub
