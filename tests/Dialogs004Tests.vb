@@ -172,18 +172,18 @@ Public Class Dialogs004Tests
         For Each p In {Tuple.Create(ConnectionStringConverter.enumDatabaseDriver.SQLOLEDB, -343955524), Tuple.Create(ConnectionStringConverter.enumDatabaseDriver.SQLNCLI, -343955623), Tuple.Create(ConnectionStringConverter.enumDatabaseDriver.SQLODBC, -343955615)}
             Assert.StartsWith(S(p.Item2) & net, ConnectionStringConverter.NetToAdo(net, p.Item1))
         Next
-        Assert.Throws(Of KeyNotFoundException)(Function() ConnectionStringConverter.AdoToNet(ConnectionStringConverter.NetToAdo(net)))
+        Assert.Equal(S(-343956218) & S(-343956179) & S(-343956150) & S(-343956125) & S(-343955815) & S(-343955752) & S(-343955720) & S(-343956125), ConnectionStringConverter.AdoToNet(ConnectionStringConverter.NetToAdo(net)))
         Assert.Throws(Of ArgumentException)(Function() ConnectionStringConverter.NetToAdo(ConnectionStringConverter.AdoToNet(ado)))
     End Sub
 
-    ' D3: a non-empty branch key switches AdoToNet to the six-key form, where missing keys give
-    ' empty values; without it every key of the first form must be there.
+    ' D3: a non-empty branch key switches AdoToNet to the six-key form; in either form missing keys
+    ' give empty values.
     <Fact>
     Public Sub Dialogs004AdoToNetBranchKeyAndMissingKeys()
         Dim tail As String = S(-343955976).Substring(1)
         Dim ado As String = S(-343955984) & S(-343955976) & "db;" & S(-343955910) & S(-343955976) & "u"
         Assert.Equal(S(-343956218) & S(-343956179) & tail & "u" & S(-343956150) & S(-343955572) & S(-343955544) & tail & "db" & S(-343955720) & S(-343956125), ConnectionStringConverter.AdoToNet(ado))
-        Assert.Throws(Of KeyNotFoundException)(Function() ConnectionStringConverter.AdoToNet(S(-343956201) & S(-343955976) & "x"))
+        Assert.Equal(S(-343956218) & tail & "x" & S(-343956179) & S(-343956150) & S(-343956125) & S(-343955783) & S(-343955752) & S(-343955720) & S(-343956125), ConnectionStringConverter.AdoToNet(S(-343956201) & S(-343955976) & "x"))
     End Sub
 
 End Class

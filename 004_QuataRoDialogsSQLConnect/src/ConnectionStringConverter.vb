@@ -30,9 +30,8 @@ Public Class ConnectionStringConverter
                 ' Blank items are skipped, as are items with no separator or with the
                 ' separator first.
                 If item.Trim().Length > 0 AndAlso pos > 0 Then
-                    ' Add throws on a repeated key, case ignored, and the empty Catch then
-                    ' returns only the entries read before it.
-                    dict.Add(item.Substring(0, pos), item.Substring(pos + 1))
+                    ' A repeated key, case ignored, takes the later value.
+                    dict(item.Substring(0, pos)) = item.Substring(pos + 1)
                 End If
             Next
         Catch
@@ -51,8 +50,10 @@ Public Class ConnectionStringConverter
         ' The second branch runs only when this key exists with a non-empty value.
         If dict.ContainsKey(StringResources.GetString(-343955984)) = False OrElse dict(StringResources.GetString(-343955984)).Length = 0 Then
 
-            ' Every key read by index here must exist, or KeyNotFoundException escapes,
-            ' because this function has no Try.
+            ' Keys read by index here that the string lacks count as empty, as in the branch below.
+            For Each key As Integer In {-343956201, -343956164, -343956142, -343955731, -343955961}
+                If Not dict.ContainsKey(StringResources.GetString(key)) Then dict(StringResources.GetString(key)) = String.Empty
+            Next
             Dim ret As String = StringResources.GetString(-343956218) & dict(StringResources.GetString(-343956201)) & StringResources.GetString(-343956179) & dict(StringResources.GetString(-343956164)) & StringResources.GetString(-343956150) & dict(StringResources.GetString(-343956142)) & StringResources.GetString(-343956125)
 
 

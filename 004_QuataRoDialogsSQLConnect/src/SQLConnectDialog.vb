@@ -182,10 +182,13 @@ Public Class SQLConnectDialog
                                                    cmbSQLServer.Items.AddRange(CType(Servers, List(Of String)).ToArray())
                                                End If
                                                cmbSQLServer.DroppedDown = True
+                                           Else
+                                               ' Without the placeholder the next drop-down searches again.
+                                               cmbSQLServer.Items.Clear()
                                            End If
                                        End Sub))
-            ThreadFrmControlsEnabled(True, String.Empty)
             BackGroundThread = Nothing
+            ThreadFrmControlsEnabled(True, String.Empty)
         End If
     End Sub
 
@@ -261,20 +264,23 @@ Public Class SQLConnectDialog
             DBList = ServerCatalog.GetDBsList(c)
             c.Close()
         Catch ex As Exception
+            c.Close()
             DBList = Nothing
         End Try
 
         ' This is the same ownership check as for the server list. A failed open or query leaves
-        ' DBList as Nothing, and the current items stay.
+        ' DBList as Nothing, and the placeholder is cleared so the next drop-down lists again.
         If BackGroundThread Is System.Threading.Thread.CurrentThread Then
             Invoke(New UiActionHandler(Sub()
                                            If TypeOf DBList Is List(Of String) AndAlso Not SQLConnectWorker.CancellationPending Then
                                                cmbDatabaseName.Items.Clear()
                                                cmbDatabaseName.Items.AddRange(DBList.ToArray())
+                                           Else
+                                               cmbDatabaseName.Items.Clear()
                                            End If
                                        End Sub))
-            ThreadFrmControlsEnabled(True, String.Empty)
             BackGroundThread = Nothing
+            ThreadFrmControlsEnabled(True, String.Empty)
         End If
 
     End Sub
@@ -354,8 +360,8 @@ Public Class SQLConnectDialog
         End If
 
         ' This is stored even when the open fails, so the error message names the server that was
-        ' tried.
-        Me.ConnectionInfo = TestBuilder
+        ' tried; a cancelled job leaves the dialog's settings as they are.
+        If BackGroundThread Is System.Threading.Thread.CurrentThread Then Me.ConnectionInfo = TestBuilder
 
         If BackGroundThread Is System.Threading.Thread.CurrentThread Then
             Invoke(New UiActionHandler(Sub()
@@ -369,8 +375,8 @@ Public Class SQLConnectDialog
                                                MessageBox.Show(String.Format(Messages.uiConnectFailedMessage, Me.ConnectionInfo.DataSource, OpenStatus.ToString()), Messages.uiConnectFailedTitle)
                                            End If
                                        End Sub))
-            ThreadFrmControlsEnabled(True, String.Empty)
             BackGroundThread = Nothing
+            ThreadFrmControlsEnabled(True, String.Empty)
         End If
     End Sub
 
