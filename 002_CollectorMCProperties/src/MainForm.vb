@@ -196,7 +196,9 @@ Public NotInheritable Class MainForm
         Try
             ' The saved splitter width is restored from the same value written on closing; if the
             ' key or value is absent, the designer width is kept.
-            _splitContainer.SplitterDistance = (Convert.ToInt32(Registry.CurrentUser.OpenSubKey(ResourceStrings.GetString(1690996872), False).GetValue(ResourceStrings.GetString(1690997108), _splitContainer.SplitterDistance)))
+            Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(ResourceStrings.GetString(1690996872), False)
+                _splitContainer.SplitterDistance = (Convert.ToInt32(key.GetValue(ResourceStrings.GetString(1690997108), _splitContainer.SplitterDistance)))
+            End Using
         Catch
         End Try
         _toolbarRelayAdmin.Visible = False
@@ -268,7 +270,9 @@ Public NotInheritable Class MainForm
         Try
             ' The key is created when absent. If writing fails, nothing is saved and closing goes
             ' on.
-            Registry.CurrentUser.CreateSubKey(ResourceStrings.GetString(1690996872)).SetValue(ResourceStrings.GetString(1690997108), _splitContainer.SplitterDistance)
+            Using key As RegistryKey = Registry.CurrentUser.CreateSubKey(ResourceStrings.GetString(1690996872))
+                key.SetValue(ResourceStrings.GetString(1690997108), _splitContainer.SplitterDistance)
+            End Using
         Catch
         End Try
     End Sub

@@ -15,7 +15,9 @@ Friend Module RegistryHelper
             Else
                 root = Registry.CurrentUser
             End If
-            Return CStr(root.OpenSubKey(ResourceStrings.GetString(1691005773), False).GetValue(name, defaultValue, RegistryValueOptions.None))
+            Using key As RegistryKey = root.OpenSubKey(ResourceStrings.GetString(1691005773), False)
+                Return CStr(key.GetValue(name, defaultValue, RegistryValueOptions.None))
+            End Using
         Catch ex As Exception
             Return defaultValue
         End Try
@@ -31,7 +33,9 @@ Friend Module RegistryHelper
         Else
             root = Registry.CurrentUser
         End If
-        root.CreateSubKey(ResourceStrings.GetString(1691005773), RegistryKeyPermissionCheck.ReadWriteSubTree).SetValue(name, value)
+        Using key As RegistryKey = root.CreateSubKey(ResourceStrings.GetString(1691005773), RegistryKeyPermissionCheck.ReadWriteSubTree)
+            key.SetValue(name, value)
+        End Using
     End Sub
 
     ''' <summary>

@@ -13,7 +13,9 @@ Friend NotInheritable Class RegistryHelper
             Else
                 root = Registry.CurrentUser
             End If
-            Return CStr(root.OpenSubKey(StringTable.GetString(1658662969), False).GetValue(name, defaultValue, RegistryValueOptions.None))
+            Using key As RegistryKey = root.OpenSubKey(StringTable.GetString(1658662969), False)
+                Return CStr(key.GetValue(name, defaultValue, RegistryValueOptions.None))
+            End Using
         Catch ex As Exception
             Return defaultValue
         End Try
@@ -28,7 +30,9 @@ Friend NotInheritable Class RegistryHelper
         End If
         ' CreateSubKey opens or creates the subkey. Unlike reading, failures here reach the
         ' caller.
-        root.CreateSubKey(StringTable.GetString(1658662969), RegistryKeyPermissionCheck.ReadWriteSubTree).SetValue(name, value)
+        Using key As RegistryKey = root.CreateSubKey(StringTable.GetString(1658662969), RegistryKeyPermissionCheck.ReadWriteSubTree)
+            key.SetValue(name, value)
+        End Using
     End Sub
 
     ''' <summary>
