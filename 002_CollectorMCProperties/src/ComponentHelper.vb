@@ -166,14 +166,11 @@ Friend NotInheritable Class ReportDataLoader
                     End If
                 Next
             End If
-            Try
-                Dim rd As System.Data.SqlClient.SqlDataReader = cmd.ExecuteReader
+            Using rd As System.Data.SqlClient.SqlDataReader = cmd.ExecuteReader
                 Dim dt As New DataTable
                 dt.Load(rd)
-                rd.Close()
                 reportSetting.ReportData = dt
-            Catch
-            End Try
+            End Using
         End If
         Return reportSetting.ReportData
     End Function
