@@ -77,7 +77,11 @@ Public Class AggregateTemplateForm
                         If Not TableEverythingExists(TableName, mTableName, mConnectionString) Then
                             ShowError(txtTableName, UiStrings.GetResourceString27())
                         End If
+                    Else
+                        Return False
                     End If
+                Else
+                    Return False
                 End If
             End If
             If olvQueryColumns.Items.Count > 0 Then
