@@ -155,7 +155,7 @@ Public Class StorageReportTests
         End Try
     End Sub
 
-    ''' <summary>With no readable configuration, Save writes a new one; the MySQL port goes out and comes back.</summary>
+    ''' <summary>With no configuration file, Save writes a new one; the MySQL port goes out and comes back. A file it cannot read stays.</summary>
     <Fact>
     Public Sub StorageSaveWritesWhatReadGivesBack()
         WriteConfig(New StorageProperties)
@@ -180,6 +180,10 @@ Public Class StorageReportTests
             Assert.Equal(3307D, Field(Of NumericUpDown)(applet, "numMyPort").Value)
             Assert.Equal("t1", Field(Of TextBox)(applet, "cbMyTable").Text)
             Assert.Equal(saved.CommandText, Field(Of TextBox)(applet, "txtCommandText").Text)
+
+            File.WriteAllText(ConfigFile, "<FlowCollectorConfig")
+            Assert.Empty(Save(main))
+            Assert.Equal("<FlowCollectorConfig", File.ReadAllText(ConfigFile))
         Finally
             main.Close()
         End Try
@@ -227,6 +231,30 @@ Public Class StorageReportTests
 
             Field(Of ToolStripMenuItem)(applet, "fAbrirOtroClip").PerformClick()
             Assert.Contains("(Port): 443", File.ReadAllText(Path.Combine(folder, "1691001030")))
+        Finally
+            main.Close()
+            Environment.CurrentDirectory = before
+        End Try
+    End Sub
+
+    ''' <summary>Export with no report open does nothing; a report without parameters exports.</summary>
+    <Fact>
+    Public Sub ReportViewerExportsReportWithoutParameters()
+        Dim folder = TestFolder(), reports = Directory.CreateDirectory(Path.Combine(folder, "1691002755")).FullName
+        File.WriteAllText(Path.Combine(reports, "1691000935"), "<Report/>")
+        File.WriteAllText(Path.Combine(reports, "1691000935.config"), "<configuration/>")
+        Dim before = Environment.CurrentDirectory
+        Environment.CurrentDirectory = folder
+        Dim opened = OpenMain(Of ReportViewerApplet)("1691002801", "_reportViewerApplet")
+        Dim main = opened.Item1, applet = opened.Item2
+        Try
+            Dim export = Field(Of ToolStripMenuItem)(applet, "fAbrirOtroClip")
+            export.PerformClick()
+            Assert.False(File.Exists(Path.Combine(folder, "1691001030")))
+            Field(Of ToolStripComboBox)(applet, "fClipList").SelectedIndex = 1
+            Answering(AddressOf Field(Of ToolStripButton)(applet, "fTbAbrirClip").PerformClick)
+            export.PerformClick()
+            Assert.Equal(Path.Combine("1691002755", "1691000935"), File.ReadAllText(Path.Combine(folder, "1691001030")))
         Finally
             main.Close()
             Environment.CurrentDirectory = before

@@ -228,6 +228,7 @@ Public NotInheritable Class ReportViewerApplet
 
     Private Sub fAbrirOtroClip_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles fAbrirOtroClip.Click
         ' Exporta el reporte actual a un archivo
+        If String.IsNullOrEmpty(Me.fReportViewer.LocalReport.ReportPath) Then Return
         SelectFirstReportCombo(Me.fReportViewer, ResourceStrings.GetString(1691001076))
         Me.fReportViewer.LocalReport.ListRenderingExtensions()
         Dim mimeType As String
@@ -335,15 +336,15 @@ Public NotInheritable Class ReportViewerApplet
 #End Region
 
     ''' <summary>
-    ''' Works through private Report Viewer fields found by name. It needs at least one parameter,
-    ''' because the Prompt property is read from item 0. Prompts are matched case-insensitively, and
-    ''' only the first match is changed.
+    ''' Works through private Report Viewer fields found by name. A report without parameters is
+    ''' left as it is. Prompts are matched case-insensitively, and only the first match is changed.
     ''' </summary>
     Private Shared Sub SelectFirstReportCombo(ByVal viewer As ReportViewer, ByVal reportComboLabel As String)
         Dim paramInfo As System.Reflection.FieldInfo = viewer.LocalReport.GetType().GetField("m_reportParameterInfoCollection", BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
         Dim getItemsMethod As MethodInfo = paramInfo.FieldType.GetMethod("GetItems", BindingFlags.Instance Or System.Reflection.BindingFlags.Public Or BindingFlags.NonPublic)
         Dim paramInfoValue As Object = paramInfo.GetValue(viewer.LocalReport)
         Dim reportParameters As IList = TryCast(getItemsMethod.Invoke(paramInfoValue, Nothing), IList)
+        If reportParameters.Count = 0 Then Return
         Dim reportParamPrompt As PropertyInfo = reportParameters(0).GetType().GetProperty("Prompt", BindingFlags.Instance Or System.Reflection.BindingFlags.Public Or BindingFlags.NonPublic)
 
         For Each reportParam As Object In reportParameters

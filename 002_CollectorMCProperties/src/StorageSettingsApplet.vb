@@ -313,15 +313,20 @@ Public NotInheritable Class StorageSettingsApplet
 
         Try
             config = Serializer.FromXMLFile(Of FlowCollectorConfig)(config, filename)
-        Catch
+        Catch ex As FileNotFoundException
 
+        Catch ex As Exception
+            ' A file that exists but cannot be read is not written over.
+            MessageBox.Show(ex.ToString)
+            Return
         End Try
         'Load xml configuration
         Dim pluginCfg As New StandaloneAggregatorConfiguration
         Try
             pluginCfg = Serializer.FromXML(Of StandaloneAggregatorConfiguration)(pluginCfg, config.AggregatorSpecialOptions)
-        Catch
-
+        Catch ex As Exception
+            MessageBox.Show(ex.ToString)
+            Return
         End Try
         If _storage Is Nothing Then
             ' ReadConfig failed: the storage starts from the saved one, and unset choices take the first item.
@@ -822,10 +827,11 @@ Public NotInheritable Class StorageSettingsApplet
 
     Private Sub btnCsvPathSelect_Click(sender As Object, e As EventArgs)
         ' A save dialog lets the user pick a CSV file that does not exist yet.
-        Dim OpenFileDialog1 = New SaveFileDialog
-        If OpenFileDialog1.ShowDialog(Me) = DialogResult.OK Then
-            txtCsvPath.Text = OpenFileDialog1.FileName
-        End If
+        Using OpenFileDialog1 As New SaveFileDialog
+            If OpenFileDialog1.ShowDialog(Me) = DialogResult.OK Then
+                txtCsvPath.Text = OpenFileDialog1.FileName
+            End If
+        End Using
     End Sub
 
     'Notify if the configuration have changes
