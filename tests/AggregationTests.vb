@@ -226,6 +226,24 @@ Public Class AggregationTests
         Assert.Equal(114, data(0))
     End Sub
 
+    <Fact>
+    Public Sub PureClasses_KeysSlicesAndInterfaces()
+        ' A long key hashes without overflow; {1, 2} gives 29.
+        Assert.Equal(29, New FlowKey With {.Bytes = {1, 2}}.GetHashCode())
+        Assert.InRange(New FlowKey With {.Bytes = Enumerable.Repeat(CByte(255), 16).ToArray()}.GetHashCode(), 0, Integer.MaxValue)
+        ' Slices sort by offset.
+        Dim slices As New List(Of FlowSlice)
+        For Each offset In {30UL, 10UL, 20UL}
+            slices.Add(New FlowSlice)
+            slices.Last().SetOffset(offset)
+        Next
+        Assert.Equal(-1, slices(1).CompareTo(slices(0)))
+        slices.Sort()
+        Assert.Equal({10UL, 20UL, 30UL}, slices.Select(Function(s) s.GetOffset()).ToArray())
+        ' An unknown id has no input interface.
+        Assert.Equal(-1, New InterfaceMap().GetInputInterface(5))
+    End Sub
+
     ' ---- rules ----
 
     <Fact>
@@ -272,6 +290,27 @@ Public Class AggregationTests
         rates.AddRow(New TimedMeasurement(#1/1/2020#, 2, 2D, 1))
         Assert.Equal(20D, rates.ComputeScaledAmount(#1/2/2020#, 2, 10D))
         Assert.Equal(10D, rates.ComputeScaledAmount(#1/2/2020#, 3, 10D))
+    End Sub
+
+    <Fact>
+    Public Sub RateTable_FailedLoadIsReported()
+        Assert.Equal(1, New RateTable().LoadRows(New SqlClient.SqlConnection("Data Source=127.0.0.1,1")))
+    End Sub
+
+    <Fact>
+    Public Sub RecordWriter_OneFailingRecordKeepsTheBufferedRows()
+        Dim writer As New FlowRecordWriter("Data Source=127.0.0.1,1;Initial Catalog=Flow;User Id=sa;Password=x;Connect Timeout=2")
+        Dim field = Function(name As String) GetType(FlowRecordWriter).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(writer)
+        ' The exporter and its interface 0 are registered already.
+        Dim exporter = QuataRo.Shared.Components.AddressHelpers.AddressToUInt(IPAddress.Loopback.Address)
+        CType(field("exporters_"), Dictionary(Of UInteger, Integer)).Add(exporter, 1)
+        CType(field("interfaces_"), Dictionary(Of ExporterInterfaceKey, Boolean)).Add(New ExporterInterfaceKey With {._exporterAddress = exporter, ._interfaceId = 0}, True)
+        writer.WriteFlowRecord(Rec("10.0.0.1", "10.0.0.9", 1, 1))
+        ' A record from an IPv6 exporter fails; the buffered row stays.
+        Dim v6 = Rec("10.0.0.2", "10.0.0.9", 1, 1)
+        v6.FlowExporter = IPAddress.IPv6Loopback
+        writer.WriteFlowRecord(v6)
+        Assert.Equal(1, CType(field("flow_records_table_"), DataTable).Rows.Count)
     End Sub
 
     <Fact>

@@ -34,13 +34,13 @@ Public NotInheritable Class FlowSlice
   End Sub
 
   ''' <summary>
-  ''' Returns 1 when this offset is greater, otherwise 0, even when it is smaller; a non-FlowSlice
-  ''' argument also gives 0.
+  ''' Compares the offsets: 1 when this offset is greater, -1 when it is smaller, otherwise 0; a
+  ''' non-FlowSlice argument gives 0.
   ''' </summary>
   Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
 
     Try
-      Return If(Me.GetOffset() > CType(obj, FlowSlice).GetOffset(), 1, 0)
+      Return Me.GetOffset().CompareTo(CType(obj, FlowSlice).GetOffset())
     Catch
       Return 0
     End Try

@@ -35,7 +35,7 @@ Public NotInheritable Class InterfaceMap
 
     Public Function GetInputInterface(id As Integer) As Integer
         Dim result As Integer = -1
-        _inputInterfaces.TryGetValue(id, result)
+        If Not _inputInterfaces.TryGetValue(id, result) Then Return -1
         Return result
     End Function
 

@@ -23,10 +23,10 @@ Public NotInheritable Class RateTable
     End Sub
 
     ''' <summary>
-    ''' Clears before querying. A failed load leaves the table empty or partly filled, and errors
-    ''' are not reported.
+    ''' Clears before querying. Returns 0 on success and 1 on any failure, which leaves the table
+    ''' empty or partly filled.
     ''' </summary>
-    Public Sub LoadRows(ByVal conn As SqlConnection)
+    Public Function LoadRows(ByVal conn As SqlConnection) As Integer
 
         sl_pricing.Clear()
 
@@ -42,10 +42,10 @@ Public NotInheritable Class RateTable
 
 
         Catch
-
+            Return 1
         End Try
-
-    End Sub
+        Return 0
+    End Function
 
 
     Public Sub AddRow(ByVal p As TimedMeasurement)

@@ -89,8 +89,7 @@ Public NotInheritable Class FlowRecordWriter
         Me.SetMaxCacheSize(Integer.MaxValue)
         Me.SetFlushInterval(20000)
 
-        ' The table must exist before the timers start, because FlushData locks on it and SyncLock
-        ' on Nothing throws.
+        ' The table must exist before the timers start, because FlushData hands it on to be copied.
         Me.CreateTable()
         Me.CreateReceiveTimer()
     End Sub
@@ -219,7 +218,7 @@ Public NotInheritable Class FlowRecordWriter
     Public Sub WriteFlowRecord(ByVal fr As FlowRecord)
         Try
             Try
-                SyncLock Me.flow_records_table_
+                SyncLock Me.table_lock_
                     Dim row As DataRow = Me.flow_records_table_.NewRow
 
                     ' An exporter is keyed by its IPv4 address as an unsigned 32-bit value, and
@@ -297,9 +296,7 @@ Public NotInheritable Class FlowRecordWriter
 
             Catch ex As Exception
 
-                ' Replacing the table discards every buffered row that has not yet been flushed,
-                ' not just the failing record.
-                Me.CreateTable()
+                ' Only the failing record is lost; the rows already buffered stay for the flush.
                 Logger.Exception(ex)
                 Return
             End Try
@@ -450,7 +447,7 @@ Public NotInheritable Class FlowRecordWriter
     Private Sub FlushData()
         Try
             Dim dt As DataTable
-            SyncLock Me.flow_records_table_
+            SyncLock Me.table_lock_
                 dt = Me.flow_records_table_
                 Me.CreateTable()
             End SyncLock
@@ -469,6 +466,8 @@ Public NotInheritable Class FlowRecordWriter
 
     ' Dati globali per il salvataggio.
     Private flow_records_table_ As DataTable
+    ' Writers and the flush lock this, not the table, which FlushData replaces.
+    Private table_lock_ As New Object
 #Region "Timer"
     Private receive_timer_ As Threading.Timer
     Private receive_timer_elapsed_ As System.Timers.Timer
