@@ -51,37 +51,39 @@ Public NotInheritable Class ItemStore
     Public Function GetOrCreateItemId(ByVal ValueName As String, ByVal conn As SqlConnection) As Integer
         Dim id_nome_valore As Integer = -1
 
-        For Each item As ExportOptions In sl_lista_mesi
-            If item.GetLabel() = ValueName AndAlso item.GetLevel() = -3 Then
-                id_nome_valore = item.GetIdent()
-                Exit For
+        SyncLock Me.sl_lista_mesi
+            For Each item As ExportOptions In sl_lista_mesi
+                If item.GetLabel() = ValueName AndAlso item.GetLevel() = -3 Then
+                    id_nome_valore = item.GetIdent()
+                    Exit For
 
+                End If
+
+            Next
+
+            If (id_nome_valore = -1) Then
+                Try
+                    Dim newCommand As New SqlCommand("InsertThresh_NEW", conn)
+                    newCommand.CommandType = CommandType.StoredProcedure
+                    newCommand.Parameters.Add(New SqlParameter("@Nome", SqlDbType.VarChar, 150))
+                    newCommand.Parameters("@Nome").Value = ValueName
+                    newCommand.Parameters.Add(New SqlParameter("@Type", SqlDbType.Int))
+                    newCommand.Parameters("@Type").Value = -3
+                    newCommand.Parameters.Add(New SqlParameter("@Return_Value", SqlDbType.Int))
+                    newCommand.Parameters("@Return_Value").Direction = ParameterDirection.ReturnValue
+
+                    newCommand.ExecuteNonQuery()
+                    ' The new id is the procedure's return value. Caching it lets later calls for the
+                    ' same name skip the insert.
+                    id_nome_valore = Convert.ToInt32(newCommand.Parameters("@Return_Value").Value)
+                    sl_lista_mesi.Add(New ExportOptions(id_nome_valore, ValueName, 1, -3, False, 0))
+                Catch ex As Exception
+
+                    Logger.Exception("Exception on Insert Threshold", ex)
+
+                End Try
             End If
-
-        Next
-
-        If (id_nome_valore = -1) Then
-            Try
-                Dim newCommand As New SqlCommand("InsertThresh_NEW", conn)
-                newCommand.CommandType = CommandType.StoredProcedure
-                newCommand.Parameters.Add(New SqlParameter("@Nome", SqlDbType.VarChar, 150))
-                newCommand.Parameters("@Nome").Value = ValueName
-                newCommand.Parameters.Add(New SqlParameter("@Type", SqlDbType.Int))
-                newCommand.Parameters("@Type").Value = -3
-                newCommand.Parameters.Add(New SqlParameter("@Return_Value", SqlDbType.Int))
-                newCommand.Parameters("@Return_Value").Direction = ParameterDirection.ReturnValue
-
-                newCommand.ExecuteNonQuery()
-                ' The new id is the procedure's return value. Caching it lets later calls for the
-                ' same name skip the insert.
-                id_nome_valore = Convert.ToInt32(newCommand.Parameters("@Return_Value").Value)
-                sl_lista_mesi.Add(New ExportOptions(id_nome_valore, ValueName, 1, -3, False, 0))
-            Catch ex As Exception
-
-                Logger.Exception("Exception on Insert Threshold", ex)
-
-            End Try
-        End If
+        End SyncLock
 
         Return id_nome_valore
 

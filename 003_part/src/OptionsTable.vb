@@ -145,8 +145,8 @@ Public NotInheritable Class PeriodCatalog
 
     ''' <summary>
     ''' Among this profile's entries whose category equals exporter, returns the id of the one with
-    ''' the latest start date, or 0 when none match. Two matches with the same start date make Add
-    ''' throw.
+    ''' the latest start date, or 0 when none match. Of two matches with the same start date the later
+    ''' one counts.
     ''' </summary>
     Public Function GetLatestPeriodId(ByVal profile As Integer, ByVal exporter As Integer) As Integer
         Dim opt As Integer = 0
@@ -154,30 +154,34 @@ Public NotInheritable Class PeriodCatalog
 
         Dim lsip As New SortedList(Of Date, Integer)
 
-        If sl_lista_opzioni.TryGetValue(profile, listaOpzioni) Then
-            For Each s As PeriodEntry In listaOpzioni
+        SyncLock sl_lista_opzioni
+            If sl_lista_opzioni.TryGetValue(profile, listaOpzioni) Then
+                For Each s As PeriodEntry In listaOpzioni
 
-                If s.GetCategoryId() = exporter Then
-                    lsip.Add(s.GetStartDate(), s.GetId())
+                    If s.GetCategoryId() = exporter Then
+                        lsip(s.GetStartDate()) = s.GetId()
+                    End If
+
+                Next
+
+                If lsip.Count > 0 Then
+                    ' Keys sort ascending, so the last value belongs to the newest start date.
+                    opt = lsip.Values(lsip.Count - 1)
                 End If
 
-            Next
-
-            If lsip.Count > 0 Then
-                ' Keys sort ascending, so the last value belongs to the newest start date.
-                opt = lsip.Values(lsip.Count - 1)
             End If
-
-        End If
+        End SyncLock
 
         Return opt
     End Function
 
     Public Function GetName(ByVal exporter As Integer) As String
-        If sl_lista_eserc.ContainsKey(exporter) Then
-            Return sl_lista_eserc(exporter)
-        Else : Return String.Empty
-        End If
+        SyncLock sl_lista_eserc
+            If sl_lista_eserc.ContainsKey(exporter) Then
+                Return sl_lista_eserc(exporter)
+            Else : Return String.Empty
+            End If
+        End SyncLock
 
 
     End Function
@@ -187,13 +191,15 @@ Public NotInheritable Class PeriodCatalog
     ''' </summary>
     Public Function IsPeriodActive(ByVal profile As Integer, ByVal exporter As Integer) As Boolean
 
-        If sl_lista_opzioni.ContainsKey(profile) Then
-            For Each s As PeriodEntry In sl_lista_opzioni(profile)
-                If s.GetId() = exporter Then
-                    Return s.IsActive()
-                End If
-            Next
-        End If
+        SyncLock sl_lista_opzioni
+            If sl_lista_opzioni.ContainsKey(profile) Then
+                For Each s As PeriodEntry In sl_lista_opzioni(profile)
+                    If s.GetId() = exporter Then
+                        Return s.IsActive()
+                    End If
+                Next
+            End If
+        End SyncLock
 
         Return True
 
@@ -205,7 +211,9 @@ Public NotInheritable Class PeriodCatalog
     ''' </summary>
     Public Function GetPeriods(ByVal profile As Integer) As List(Of PeriodEntry)
         Dim slo As List(Of PeriodEntry) = Nothing
-        sl_lista_opzioni.TryGetValue(profile, slo)
+        SyncLock sl_lista_opzioni
+            sl_lista_opzioni.TryGetValue(profile, slo)
+        End SyncLock
 
         Return slo
     End Function

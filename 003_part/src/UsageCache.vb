@@ -39,9 +39,11 @@ Public NotInheritable Class UsageCache
         ' exporter 7 and report 3 give "7-3-yyyy-MM-dd-yyyy-MM-dd".
         Dim key As String = flowexporterID & "-" & reportID & "-" & reportdate.ToString("yyyy-MM-dd") & "-" & reportdate.ToString("yyyy-MM-dd")
 
-        If _products.ContainsKey(key) Then
-            Return _products(key).GetCode()
-        End If
+        SyncLock _products
+            If _products.ContainsKey(key) Then
+                Return _products(key).GetCode()
+            End If
+        End SyncLock
 
         Using _conn As New SqlConnection(ConnectionString)
             _conn.Open()
@@ -75,7 +77,9 @@ Public NotInheritable Class UsageCache
                 parprice = DirectCast(SqlCm.Parameters("@partprice").Value, Decimal)
             End If
 
-            _products.Add(key, New RateRecord(priceID, flowexporterID, reportID, parprice, reportdate, enddate, price))
+            SyncLock _products
+                _products(key) = New RateRecord(priceID, flowexporterID, reportID, parprice, reportdate, enddate, price)
+            End SyncLock
 
             Return price
         End Using
@@ -92,9 +96,11 @@ Public NotInheritable Class UsageCache
             Dim key As String = flowexporterID & "-" & reportID & "-" & reportdate.ToString("yyyy-MM-dd") & "-" & reportdate.ToString("yyyy-MM-dd")
 
             Dim entry As RateRecord = Nothing
-            If _products.TryGetValue(key, entry) Then
-                Return entry.GetAmount()
-            End If
+            SyncLock _products
+                If _products.TryGetValue(key, entry) Then
+                    Return entry.GetAmount()
+                End If
+            End SyncLock
 
             Using _conn As New SqlConnection(ConnectionString)
                 _conn.Open()
@@ -109,7 +115,9 @@ Public NotInheritable Class UsageCache
                 Dim parprice As Decimal = DirectCast(SqlCm.Parameters("@partprice").Value, Decimal)
                 Dim price As ULong = CULng(SqlCm.Parameters("@Price").Value)
 
-                _products.Add(key, New RateRecord(priceID, flowexporterID, reportID, parprice, reportdate, enddate, price))
+                SyncLock _products
+                    _products(key) = New RateRecord(priceID, flowexporterID, reportID, parprice, reportdate, enddate, price)
+                End SyncLock
                 Return parprice
             End Using
 
