@@ -182,10 +182,9 @@ Public Class FlowTests
         WaitFor(storage, 4)
 
         ' 72 payload bytes stay in a file, 72 + 72 pass the limit, and so does one packet of 120.
-        ' The next file takes the same name (the time format is hidden text), and OpenOrCreate
-        ' writes it from the start, keeping the longer tail.
-        Dim twoSmall As Byte() = Join(Frame(small), Frame(small))
-        Assert.Equal(Join(Frame(V5(2)), twoSmall.Skip(Frame(V5(2)).Length).ToArray()), ReadLog(config))
+        ' The next file takes the same name (the time format is hidden text) and is appended to,
+        ' so no packet is lost.
+        Assert.Equal(Join(Frame(small), Frame(small), Frame(V5(2))), ReadLog(config))
     End Sub
 
     ' S4 compression: a closed gzip log holds its frames. (A zip log can't be read back here: the

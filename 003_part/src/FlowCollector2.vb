@@ -363,8 +363,8 @@ Public NotInheritable Class FlowCollector2
     End Function
 
     ''' <summary>
-    ''' Resets _binFileSize for the new file. OpenOrCreate does not truncate, so reusing an existing
-    ''' name overwrites it from the start and keeps any longer tail.
+    ''' Resets _binFileSize for the new file. An existing file of the same name is appended to, so
+    ''' its packets are kept.
     ''' </summary>
     Private Function OpenBinStream(oldStream As Stream, ByRef fileName As String) As Stream
         If oldStream IsNot Nothing Then
@@ -378,7 +378,7 @@ Public NotInheritable Class FlowCollector2
         Dim mode As IPCollector.FlowCollectorConfig.CompressionModeEnum = GetConfig().CompressionMode
         Select Case mode
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.None
-                Return New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write, FileShare.Read)
+                Return New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read)
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.Zip
                 ' The whole log goes into a single zip entry, and the read side opens only the
                 ' first entry.
@@ -388,11 +388,11 @@ Public NotInheritable Class FlowCollector2
                 Return zip
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.GZip
                 ' leaveOpen is False, so closing the gzip stream also closes the file.
-                Dim gzip As New Ionic.Zlib.GZipStream(New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write, FileShare.Read), Ionic.Zlib.CompressionMode.Compress, False)
+                Dim gzip As New Ionic.Zlib.GZipStream(New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read), Ionic.Zlib.CompressionMode.Compress, False)
                 Return gzip
         End Select
 
-        Return New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write, FileShare.Read)
+        Return New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read)
     End Function
 
     Private Function OpenBinStreamForRead(fileName As String) As Stream
