@@ -204,7 +204,8 @@ Public Class FlowTests
     End Sub
 
     ' S5, as the README starts it: the licence refusal stops the collector, but the replay it began
-    ' runs on, its records reach the storage before the stop ends, and then the process ends.
+    ' runs on, its records reach the storage before the stop ends, and then the process ends. A
+    ' last record cut short (a crash while writing) is not replayed.
     <Fact>
     Public Sub ReplayProcessFeedsTheStorageBehindTheLicenceRefusalAndEnds()
         Dim config As FlowCollectorConfig = NewConfig(FlowCollectorConfig.CompressionModeEnum.None)
@@ -219,7 +220,7 @@ Public Class FlowTests
         Dim replaySwitch As String = LocalizedText.GetMessageSeven()
         SerializeExtensions.Serializer.ToXMLFile(config, Path.Combine(dataFolder, replaySwitch & ".v3.xml"))
         Dim binFile As String = Path.Combine(Directory.CreateDirectory(config.BinLogPath).FullName, "recorded.bin")
-        File.WriteAllBytes(binFile, Join(Frame(V5(2)), Frame(V9(1, V9Template)), Frame(V9(1, V9Data))))
+        File.WriteAllBytes(binFile, Join(Frame(V5(2)), Frame(V9(1, V9Template)), Frame(V9(1, V9Data)), Frame(V5(1)).Take(60).ToArray()))
 
         Dim info As New ProcessStartInfo("mono", String.Format("""{0}"" {1} {1} ""{2}"" ""{3}""", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "App.exe"),
                                                                replaySwitch, binFile, binFile & ".missing")) With {.UseShellExecute = False}
