@@ -235,7 +235,33 @@ Public Class FlowTests
         File.Delete(Path.Combine(dataFolder, replaySwitch & ".v3.xml"))
     End Sub
 
-    ' S9: in Tcp mode each packet's records go out as a line each to the broadcaster's clients.
+    ' The aggregator writes the flows it holds when it stops, with no timed flush due.
+    <Fact>
+    Public Sub AggregatorStopWritesTheFlowsItHolds()
+        Dim csv As String = Path.GetTempFileName()
+        Dim options As New FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration
+        options.Storage.Type = FlowCollector.Aggregator.Standalone.EnumStorageType.Csv
+        options.Storage.ConnectionString = csv
+        options.Storage.Fields.AddRange({"IPV4_SRC_ADDR", "IN_BYTES"})
+        Dim config As New FlowCollectorConfig With {.DatabaseFlushInterval = 600000, .AggregatorSpecialOptions = SerializeExtensions.Serializer.ToXML(options)}
+        Dim storage As New FlowsStorage()
+        Dim aggregator As New FlowAggregator(storage, New ManualResetEvent(False)) With {.Configuration = config}
+        aggregator.Start()
+        Parse(New FlowReader(), V5(2)).ForEach(AddressOf storage.AddRecord)
+        While storage.RecordsCount > 0
+            Thread.Sleep(50)
+        End While
+
+        aggregator.Stop()
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(10)
+        While File.ReadAllLines(csv).Length < 2 AndAlso DateTime.Now < deadline
+            Thread.Sleep(50)
+        End While
+        Assert.Equal({"10.0.0.1,1000", "10.0.0.2,2000"}, File.ReadAllLines(csv).OrderBy(Function(l) l).ToArray())
+    End Sub
+
+    ' S9: in Tcp mode each packet's records go out as a line each to the broadcaster's clients,
+    ' also after a stop and start.
     <Fact>
     Public Sub TcpModeSendsALinePerRecordToConnectedClients()
         Dim config As FlowCollectorConfig = NewConfig(FlowCollectorConfig.CompressionModeEnum.None)

@@ -24,6 +24,7 @@ Friend NotInheritable Class FlowAggregator
     Private storage As FlowsStorage
 
     Private _aggregatedFlows As Dictionary(Of FlowKey, FlowRecord)
+    Private flowsLock As New Object
     Private _isRunning As Boolean
     Private keyList As List(Of TemplateType)
     Private timerpass As System.Threading.Timer
@@ -68,11 +69,12 @@ Friend NotInheritable Class FlowAggregator
 
         workerThread.Start()
 
-        ' One-shot timer rearmed at the end of each callback, so flush callbacks never overlap.
+        ' One-shot timer rearmed at the end of each callback while running, so flush callbacks
+        ' never overlap and none is rearmed after Stop.
         timerpass = New System.Threading.Timer(New TimerCallback(Sub(ByVal obj As Object)
                                                                      Logger.Debug("flush cache")
                                                                      FlushBuffer()
-                                                                     timerpass.Change(Configuration.DatabaseFlushInterval, System.Threading.Timeout.Infinite)
+                                                                     If _isRunning Then timerpass.Change(Configuration.DatabaseFlushInterval, System.Threading.Timeout.Infinite)
                                                                  End Sub), Nothing, Configuration.DatabaseFlushInterval, System.Threading.Timeout.Infinite)
 
         Return True
@@ -115,8 +117,8 @@ Friend NotInheritable Class FlowAggregator
     End Sub
 
     ''' <summary>
-    ''' Join waits for the worker to finish its current pass. Dump threads already started run on by
-    ''' themselves.
+    ''' Join waits for the worker to finish its current pass; the flows it buffered are then
+    ''' flushed. Dump threads already started run on by themselves.
     ''' </summary>
     Public Overrides Function [Stop]() As Boolean
         _isRunning = False
@@ -127,6 +129,7 @@ Friend NotInheritable Class FlowAggregator
 
         Try
             workerThread.Join()
+            FlushBuffer()
         Catch
         End Try
 
@@ -179,7 +182,7 @@ Friend NotInheritable Class FlowAggregator
 
                 If flows.Count > 0 Then
                     Logger.Debug("processing flows:", flows.Count)
-                    SyncLock Me._aggregatedFlows
+                    SyncLock flowsLock
                         Logger.Debug("new record added to cache, totala record", Me._aggregatedFlows.Count)
                         For Each flow In flows
 
@@ -235,9 +238,9 @@ Friend NotInheritable Class FlowAggregator
         Try
             If Me._aggregatedFlows.Count > 0 Then
                 Dim tmp As Dictionary(Of FlowKey, FlowRecord)
-                SyncLock Me._aggregatedFlows
+                SyncLock flowsLock
                     tmp = Me._aggregatedFlows
-                    ' Later SyncLock calls lock the new dictionary, so the swapped-out one is used
+                    ' Merges and other flushes take the same lock, so the swapped-out one is used
                     ' only by the dump thread.
                     Me._aggregatedFlows = New Dictionary(Of FlowKey, FlowRecord)
                 End SyncLock
@@ -276,12 +279,13 @@ Friend NotInheritable Class FlowAggregator
     End Sub
 
     ''' <summary>
-    ''' Stops the worker if it is running and releases the flush timer.
+    ''' Stops the worker if it is running and releases the flush and reconnect timers.
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         If _isRunning Then Me.Stop()
 
         If timerpass IsNot Nothing Then timerpass.Dispose()
+        If _connectTimer IsNot Nothing Then _connectTimer.Dispose() : _connectTimer = Nothing
 
     End Sub
 End Class
