@@ -266,12 +266,22 @@ Public Class FlowTests
     Public Sub TcpModeSendsALinePerRecordToConnectedClients()
         Dim config As FlowCollectorConfig = NewConfig(FlowCollectorConfig.CompressionModeEnum.None)
         config.AggregateType = FlowCollectorConfig.AggregatorTypeEnum.Tcp
-        StartCollector(config, New FlowsStorage())
+        Dim collector As FlowCollector2 = StartCollector(config, New FlowsStorage())
         Using client As New TcpClient("127.0.0.1", 10888), reader As New StreamReader(client.GetStream())
             client.ReceiveTimeout = 10000
             Thread.Sleep(500)
             Send(config, V5(2))
             Assert.Equal(StringTable.GetString(1658659479), reader.ReadLine())
+            Assert.Equal(StringTable.GetString(1658659479), reader.ReadLine())
+            ' A stop closes the client and frees the port, so a restart (a reload) accepts anew.
+            collector.Stop()
+            Assert.Null(reader.ReadLine())
+        End Using
+        collector.Start()
+        Using client As New TcpClient("127.0.0.1", 10888), reader As New StreamReader(client.GetStream())
+            client.ReceiveTimeout = 10000
+            Thread.Sleep(500)
+            Send(config, V5(1))
             Assert.Equal(StringTable.GetString(1658659479), reader.ReadLine())
         End Using
     End Sub

@@ -159,6 +159,7 @@ Public NotInheritable Class FlowCollector2
             _binStream.Close()
             _binStream.Dispose()
         End If
+        If _broadcaster IsNot Nothing Then _broadcaster.StopAccepting()
 
         Logger.Status(StringTable.GetString(1658659567))
     End Sub
@@ -227,7 +228,7 @@ Public NotInheritable Class FlowCollector2
             ' Parsing runs outside the lock so slow parsing does not hold up log writes.
             ParsePacket(packet.Data, packet.DataLength, endPoint.Address, _storage)
 
-            If GetConfig().AggregateType = IPCollector.FlowCollectorConfig.AggregatorTypeEnum.Tcp Then
+            If GetConfig().AggregateType = IPCollector.FlowCollectorConfig.AggregatorTypeEnum.Tcp AndAlso _broadcaster IsNot Nothing Then
                 records = _storage.GetRecordsCopy()
                 If records IsNot Nothing Then
                     If records.Count > 0 Then

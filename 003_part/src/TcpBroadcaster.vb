@@ -47,7 +47,11 @@ Public NotInheritable Class TcpBroadcaster
                 Me._acceptThread.Abort()
             End If
         End If
-        Me._clients.Clear()
+        Me._listener.Stop()
+        SyncLock Me._syncRoot
+            Me._clients.ForEach(Sub(c As TcpClient) c.Close())
+            Me._clients.Clear()
+        End SyncLock
     End Sub
 
     Private Sub AcceptLoop()
@@ -59,9 +63,10 @@ Public NotInheritable Class TcpBroadcaster
                     ' The one-second send timeout limits how long a stalled client can hold up
                     ' Broadcast.
                     client.SendTimeout = 1000
-                    ' Clients are never removed here. Disconnected ones stay in the list and are
-                    ' skipped by the Connected check.
-                    Me._clients.Add(client)
+                    ' Disconnected clients are closed and removed by Broadcast.
+                    SyncLock Me._syncRoot
+                        Me._clients.Add(client)
+                    End SyncLock
                 Catch ex As ThreadAbortException
                     Return
                 Catch ex As Exception
@@ -75,18 +80,24 @@ Public NotInheritable Class TcpBroadcaster
         ' Characters outside ASCII become '?', and every message ends with CRLF.
         Dim data As Byte() = Encoding.ASCII.GetBytes(message & vbCrLf)
         Dim i As Integer = 0
-        While i < Me._clients.Count
-            ' Errors are swallowed for each client, so one failing client does not stop delivery
-            ' to the rest.
-            Try
-                If Me._clients(i).Connected Then
-                    Me._clients(i).GetStream().Write(data, 0, data.Length)
-                End If
-            Catch ex As IOException
-            Catch ex As SocketException
-            Catch ex As Exception
-            End Try
-            i += 1
-        End While
+        SyncLock Me._syncRoot
+            While i < Me._clients.Count
+                ' Errors are swallowed for each client, so one failing client does not stop
+                ' delivery to the rest.
+                Try
+                    If Me._clients(i).Connected Then
+                        Me._clients(i).GetStream().Write(data, 0, data.Length)
+                    Else
+                        Me._clients(i).Close()
+                        Me._clients.RemoveAt(i)
+                        Continue While
+                    End If
+                Catch ex As IOException
+                Catch ex As SocketException
+                Catch ex As Exception
+                End Try
+                i += 1
+            End While
+        End SyncLock
     End Sub
 End Class
