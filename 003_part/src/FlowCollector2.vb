@@ -33,7 +33,12 @@ Public NotInheritable Class FlowCollector2
     ''' <remarks></remarks>
     Public Event SourceAdded As EventHandler
 
+    ''' <summary>
+    ''' A handler equal to one already added replaces it, so each reload that adds the same handler
+    ''' leaves it added once.
+    ''' </summary>
     Public Sub AddSourceAddedHandler(handler As EventHandler)
+        RemoveHandler SourceAdded, handler
         AddHandler SourceAdded, handler
     End Sub
 
@@ -149,6 +154,7 @@ Public NotInheritable Class FlowCollector2
                 _listeners.Clear()
             End If
         End If
+        If _broadcaster IsNot Nothing Then _broadcaster.StopAccepting()
 
         ' Gives handlers that are already running time to finish their writes before the writer is
         ' closed under them.
@@ -159,7 +165,6 @@ Public NotInheritable Class FlowCollector2
             _binStream.Close()
             _binStream.Dispose()
         End If
-        If _broadcaster IsNot Nothing Then _broadcaster.StopAccepting()
 
         Logger.Status(StringTable.GetString(1658659567))
     End Sub
@@ -175,22 +180,24 @@ Public NotInheritable Class FlowCollector2
             Dim addressBytes As Byte() = endPoint.Address.GetAddressBytes()
 
             ' The first packet from each address that is not excluded adds an inactive source to
-            ' the configured list and raises SourceAdded. Excluded addresses are still logged and
-            ' parsed.
+            ' the configured list and raises SourceAdded, under a lock, since each listener port
+            ' runs on its own thread. Excluded addresses are still logged and parsed.
             If Not _excludedAddresses.Contains(endPoint.Address) Then
-                If Not _knownAddresses.Contains(endPoint.Address) AndAlso Not GetConfig().FlowSources.Exists(Function(known) known.Address = endPoint.Address.ToString()) Then
-                    Logger.Status(String.Format(StringTable.GetString(1658659520), endPoint.Address))
-                    _knownAddresses.Add(endPoint.Address)
+                SyncLock _knownAddresses
+                    If Not _knownAddresses.Contains(endPoint.Address) AndAlso Not GetConfig().FlowSources.Exists(Function(known) known.Address = endPoint.Address.ToString()) Then
+                        Logger.Status(String.Format(StringTable.GetString(1658659520), endPoint.Address))
+                        _knownAddresses.Add(endPoint.Address)
 
-                    Dim sources As List(Of IPCollector.FlowSource) = GetConfig().FlowSources
-                    Dim source As New IPCollector.FlowSource()
-                    source.Address = endPoint.Address.ToString()
-                    source.Description = String.Empty
-                    source.IsActive = False
-                    sources.Add(source)
+                        Dim sources As List(Of IPCollector.FlowSource) = GetConfig().FlowSources
+                        Dim source As New IPCollector.FlowSource()
+                        source.Address = endPoint.Address.ToString()
+                        source.Description = String.Empty
+                        source.IsActive = False
+                        sources.Add(source)
 
-                    RaiseEvent SourceAdded(Me, New EventArgs())
-                End If
+                        RaiseEvent SourceAdded(Me, New EventArgs())
+                    End If
+                End SyncLock
             End If
 
             ' Each record in the log is an Int32 address length, the address bytes, an Int32 data
@@ -215,11 +222,13 @@ Public NotInheritable Class FlowCollector2
                 Catch
                 End Try
 
-                ' The next time advances by one period per rotation. After a long silence, each
-                ' following packet rotates again until _nextFileTime passes the current time.
+                ' The next time advances by one period per rotation, and past the current time
+                ' after a long silence, so the next packet does not rotate again.
                 If _binFileSize > GetConfig().MaxBinFileSize OrElse DateTime.Now > _nextFileTime Then
                     _binWriter.Close()
-                    _nextFileTime = GetNextFileTime(_nextFileTime)
+                    Do
+                        _nextFileTime = GetNextFileTime(_nextFileTime)
+                    Loop While DateTime.Now > _nextFileTime
                     _binStream = OpenBinStream(_binStream, _binFileName)
                     _binWriter = New BinaryWriter(_binStream)
                 End If

@@ -8,7 +8,7 @@ Friend NotInheritable Class RandomExitTimer
     ''' </summary>
     Public Sub ScheduleExit()
         Dim rnd As Random = New Random()
-        Me._timer = New System.Timers.Timer(rnd.Next(5000))
+        Me._timer = New System.Timers.Timer(rnd.Next(1, 5000))
         AddHandler Me._timer.Elapsed, AddressOf Me.OnTimerElapsed
         Me._timer.Start()
     End Sub
