@@ -182,10 +182,9 @@ Public Class FlowTests
         WaitFor(storage, 4)
 
         ' 72 payload bytes stay in a file, 72 + 72 pass the limit, and so does one packet of 120.
-        ' The next file takes the same name (the time format is hidden text), and OpenOrCreate
-        ' writes it from the start, keeping the longer tail.
-        Dim twoSmall As Byte() = Join(Frame(small), Frame(small))
-        Assert.Equal(Join(Frame(V5(2)), twoSmall.Skip(Frame(V5(2)).Length).ToArray()), ReadLog(config))
+        ' The next file takes the same name (the time format is hidden text) and is appended to,
+        ' so no packet is lost.
+        Assert.Equal(Join(Frame(small), Frame(small), Frame(V5(2))), ReadLog(config))
     End Sub
 
     ' S4 compression: a closed gzip log holds its frames. (A zip log can't be read back here: the
@@ -205,7 +204,8 @@ Public Class FlowTests
     End Sub
 
     ' S5, as the README starts it: the licence refusal stops the collector, but the replay it began
-    ' runs on, its records reach the storage before the stop ends, and then the process ends.
+    ' runs on, its records reach the storage before the stop ends, and then the process ends. A
+    ' last record cut short (a crash while writing) is not replayed.
     <Fact>
     Public Sub ReplayProcessFeedsTheStorageBehindTheLicenceRefusalAndEnds()
         Dim config As FlowCollectorConfig = NewConfig(FlowCollectorConfig.CompressionModeEnum.None)
@@ -220,7 +220,7 @@ Public Class FlowTests
         Dim replaySwitch As String = LocalizedText.GetMessageSeven()
         SerializeExtensions.Serializer.ToXMLFile(config, Path.Combine(dataFolder, replaySwitch & ".v3.xml"))
         Dim binFile As String = Path.Combine(Directory.CreateDirectory(config.BinLogPath).FullName, "recorded.bin")
-        File.WriteAllBytes(binFile, Join(Frame(V5(2)), Frame(V9(1, V9Template)), Frame(V9(1, V9Data))))
+        File.WriteAllBytes(binFile, Join(Frame(V5(2)), Frame(V9(1, V9Template)), Frame(V9(1, V9Data)), Frame(V5(1)).Take(60).ToArray()))
 
         Dim info As New ProcessStartInfo("mono", String.Format("""{0}"" {1} {1} ""{2}"" ""{3}""", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "App.exe"),
                                                                replaySwitch, binFile, binFile & ".missing")) With {.UseShellExecute = False}
@@ -235,17 +235,53 @@ Public Class FlowTests
         File.Delete(Path.Combine(dataFolder, replaySwitch & ".v3.xml"))
     End Sub
 
-    ' S9: in Tcp mode each packet's records go out as a line each to the broadcaster's clients.
+    ' The aggregator writes the flows it holds when it stops, with no timed flush due.
+    <Fact>
+    Public Sub AggregatorStopWritesTheFlowsItHolds()
+        Dim csv As String = Path.GetTempFileName()
+        Dim options As New FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration
+        options.Storage.Type = FlowCollector.Aggregator.Standalone.EnumStorageType.Csv
+        options.Storage.ConnectionString = csv
+        options.Storage.Fields.AddRange({"IPV4_SRC_ADDR", "IN_BYTES"})
+        Dim config As New FlowCollectorConfig With {.DatabaseFlushInterval = 600000, .AggregatorSpecialOptions = SerializeExtensions.Serializer.ToXML(options)}
+        Dim storage As New FlowsStorage()
+        Dim aggregator As New FlowAggregator(storage, New ManualResetEvent(False)) With {.Configuration = config}
+        aggregator.Start()
+        Parse(New FlowReader(), V5(2)).ForEach(AddressOf storage.AddRecord)
+        While storage.RecordsCount > 0
+            Thread.Sleep(50)
+        End While
+
+        aggregator.Stop()
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(10)
+        While File.ReadAllLines(csv).Length < 2 AndAlso DateTime.Now < deadline
+            Thread.Sleep(50)
+        End While
+        Assert.Equal({"10.0.0.1,1000", "10.0.0.2,2000"}, File.ReadAllLines(csv).OrderBy(Function(l) l).ToArray())
+    End Sub
+
+    ' S9: in Tcp mode each packet's records go out as a line each to the broadcaster's clients,
+    ' also after a stop and start.
     <Fact>
     Public Sub TcpModeSendsALinePerRecordToConnectedClients()
         Dim config As FlowCollectorConfig = NewConfig(FlowCollectorConfig.CompressionModeEnum.None)
         config.AggregateType = FlowCollectorConfig.AggregatorTypeEnum.Tcp
-        StartCollector(config, New FlowsStorage())
+        Dim collector As FlowCollector2 = StartCollector(config, New FlowsStorage())
         Using client As New TcpClient("127.0.0.1", 10888), reader As New StreamReader(client.GetStream())
             client.ReceiveTimeout = 10000
             Thread.Sleep(500)
             Send(config, V5(2))
             Assert.Equal(StringTable.GetString(1658659479), reader.ReadLine())
+            Assert.Equal(StringTable.GetString(1658659479), reader.ReadLine())
+            ' A stop closes the client and frees the port, so a restart (a reload) accepts anew.
+            collector.Stop()
+            Assert.Null(reader.ReadLine())
+        End Using
+        collector.Start()
+        Using client As New TcpClient("127.0.0.1", 10888), reader As New StreamReader(client.GetStream())
+            client.ReceiveTimeout = 10000
+            Thread.Sleep(500)
+            Send(config, V5(1))
             Assert.Equal(StringTable.GetString(1658659479), reader.ReadLine())
         End Using
     End Sub

@@ -33,7 +33,12 @@ Public NotInheritable Class FlowCollector2
     ''' <remarks></remarks>
     Public Event SourceAdded As EventHandler
 
+    ''' <summary>
+    ''' A handler equal to one already added replaces it, so each reload that adds the same handler
+    ''' leaves it added once.
+    ''' </summary>
     Public Sub AddSourceAddedHandler(handler As EventHandler)
+        RemoveHandler SourceAdded, handler
         AddHandler SourceAdded, handler
     End Sub
 
@@ -149,6 +154,7 @@ Public NotInheritable Class FlowCollector2
                 _listeners.Clear()
             End If
         End If
+        If _broadcaster IsNot Nothing Then _broadcaster.StopAccepting()
 
         ' Gives handlers that are already running time to finish their writes before the writer is
         ' closed under them.
@@ -174,22 +180,24 @@ Public NotInheritable Class FlowCollector2
             Dim addressBytes As Byte() = endPoint.Address.GetAddressBytes()
 
             ' The first packet from each address that is not excluded adds an inactive source to
-            ' the configured list and raises SourceAdded. Excluded addresses are still logged and
-            ' parsed.
+            ' the configured list and raises SourceAdded, under a lock, since each listener port
+            ' runs on its own thread. Excluded addresses are still logged and parsed.
             If Not _excludedAddresses.Contains(endPoint.Address) Then
-                If Not _knownAddresses.Contains(endPoint.Address) AndAlso Not GetConfig().FlowSources.Exists(Function(known) known.Address = endPoint.Address.ToString()) Then
-                    Logger.Status(String.Format(StringTable.GetString(1658659520), endPoint.Address))
-                    _knownAddresses.Add(endPoint.Address)
+                SyncLock _knownAddresses
+                    If Not _knownAddresses.Contains(endPoint.Address) AndAlso Not GetConfig().FlowSources.Exists(Function(known) known.Address = endPoint.Address.ToString()) Then
+                        Logger.Status(String.Format(StringTable.GetString(1658659520), endPoint.Address))
+                        _knownAddresses.Add(endPoint.Address)
 
-                    Dim sources As List(Of IPCollector.FlowSource) = GetConfig().FlowSources
-                    Dim source As New IPCollector.FlowSource()
-                    source.Address = endPoint.Address.ToString()
-                    source.Description = String.Empty
-                    source.IsActive = False
-                    sources.Add(source)
+                        Dim sources As List(Of IPCollector.FlowSource) = GetConfig().FlowSources
+                        Dim source As New IPCollector.FlowSource()
+                        source.Address = endPoint.Address.ToString()
+                        source.Description = String.Empty
+                        source.IsActive = False
+                        sources.Add(source)
 
-                    RaiseEvent SourceAdded(Me, New EventArgs())
-                End If
+                        RaiseEvent SourceAdded(Me, New EventArgs())
+                    End If
+                End SyncLock
             End If
 
             ' Each record in the log is an Int32 address length, the address bytes, an Int32 data
@@ -214,11 +222,13 @@ Public NotInheritable Class FlowCollector2
                 Catch
                 End Try
 
-                ' The next time advances by one period per rotation. After a long silence, each
-                ' following packet rotates again until _nextFileTime passes the current time.
+                ' The next time advances by one period per rotation, and past the current time
+                ' after a long silence, so the next packet does not rotate again.
                 If _binFileSize > GetConfig().MaxBinFileSize OrElse DateTime.Now > _nextFileTime Then
                     _binWriter.Close()
-                    _nextFileTime = GetNextFileTime(_nextFileTime)
+                    Do
+                        _nextFileTime = GetNextFileTime(_nextFileTime)
+                    Loop While DateTime.Now > _nextFileTime
                     _binStream = OpenBinStream(_binStream, _binFileName)
                     _binWriter = New BinaryWriter(_binStream)
                 End If
@@ -227,7 +237,7 @@ Public NotInheritable Class FlowCollector2
             ' Parsing runs outside the lock so slow parsing does not hold up log writes.
             ParsePacket(packet.Data, packet.DataLength, endPoint.Address, _storage)
 
-            If GetConfig().AggregateType = IPCollector.FlowCollectorConfig.AggregatorTypeEnum.Tcp Then
+            If GetConfig().AggregateType = IPCollector.FlowCollectorConfig.AggregatorTypeEnum.Tcp AndAlso _broadcaster IsNot Nothing Then
                 records = _storage.GetRecordsCopy()
                 If records IsNot Nothing Then
                     If records.Count > 0 Then
@@ -363,8 +373,8 @@ Public NotInheritable Class FlowCollector2
     End Function
 
     ''' <summary>
-    ''' Resets _binFileSize for the new file. OpenOrCreate does not truncate, so reusing an existing
-    ''' name overwrites it from the start and keeps any longer tail.
+    ''' Resets _binFileSize for the new file. An existing file of the same name is appended to, so
+    ''' its packets are kept.
     ''' </summary>
     Private Function OpenBinStream(oldStream As Stream, ByRef fileName As String) As Stream
         If oldStream IsNot Nothing Then
@@ -378,7 +388,7 @@ Public NotInheritable Class FlowCollector2
         Dim mode As IPCollector.FlowCollectorConfig.CompressionModeEnum = GetConfig().CompressionMode
         Select Case mode
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.None
-                Return New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write, FileShare.Read)
+                Return New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read)
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.Zip
                 ' The whole log goes into a single zip entry, and the read side opens only the
                 ' first entry.
@@ -388,11 +398,11 @@ Public NotInheritable Class FlowCollector2
                 Return zip
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.GZip
                 ' leaveOpen is False, so closing the gzip stream also closes the file.
-                Dim gzip As New Ionic.Zlib.GZipStream(New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write, FileShare.Read), Ionic.Zlib.CompressionMode.Compress, False)
+                Dim gzip As New Ionic.Zlib.GZipStream(New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read), Ionic.Zlib.CompressionMode.Compress, False)
                 Return gzip
         End Select
 
-        Return New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write, FileShare.Read)
+        Return New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read)
     End Function
 
     Private Function OpenBinStreamForRead(fileName As String) As Stream
