@@ -24,11 +24,6 @@ Friend NotInheritable Class ImageResources
     End Property
 End Class
 
-''' <summary>
-''' A piece of UI work that a background job hands to the form's thread.
-''' </summary>
-Friend Delegate Sub UiActionHandler()
-
 Friend Module OleDbProviders
     ''' <summary>The OLE DB provider put before a SqlClient connection string.</summary>
     Friend Const strSQLOLEDB As String = "Provider=SQLOLEDB;"

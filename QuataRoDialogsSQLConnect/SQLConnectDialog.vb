@@ -122,7 +122,7 @@ Public Class SQLConnectDialog
             ' that.
             If Not (Me.IsDisposed) Then
                 If (Me.InvokeRequired) Then
-                    Me.Invoke(New UiActionHandler(Sub() FrmControlsEnabled(enabled2, status2)))
+                    Me.Invoke(New MethodInvoker(Sub() FrmControlsEnabled(enabled2, status2)))
                 Else
                     FrmControlsEnabled(enabled2, status2)
                 End If
@@ -148,7 +148,7 @@ Public Class SQLConnectDialog
         If cmbSQLServer.Items.Count = 0 Then
             ' The list is empty while the search runs, so the drop-down is closed after this event
             ' has finished opening it.
-            BeginInvoke(New UiActionHandler(Sub() cmbSQLServer.DroppedDown = False))
+            BeginInvoke(New MethodInvoker(Sub() cmbSQLServer.DroppedDown = False))
             cmbSQLServer.Items.Add(Messages.uiProgressStatusSearch)
             ThreadFrmControlsEnabled(False, Messages.uiProgressStatusSearch)
             Dim FillServerList As New Threading.Thread(AddressOf FillServerListThreaded)
@@ -172,7 +172,7 @@ Public Class SQLConnectDialog
         ' it to Nothing, and a newer job replaces it, so a thread that finishes late drops its
         ' result and leaves the controls as they are.
         If BackGroundThread Is System.Threading.Thread.CurrentThread Then
-            Invoke(New UiActionHandler(Sub()
+            Invoke(New MethodInvoker(Sub()
                                            If Servers IsNot Nothing Then
                                                cmbSQLServer.Items.Clear()
                                                ' The blank first entry lets the user go back to an
@@ -271,7 +271,7 @@ Public Class SQLConnectDialog
         ' This is the same ownership check as for the server list. A failed open or query leaves
         ' DBList as Nothing, and the placeholder is cleared so the next drop-down lists again.
         If BackGroundThread Is System.Threading.Thread.CurrentThread Then
-            Invoke(New UiActionHandler(Sub()
+            Invoke(New MethodInvoker(Sub()
                                            If TypeOf DBList Is List(Of String) AndAlso Not SQLConnectWorker.CancellationPending Then
                                                cmbDatabaseName.Items.Clear()
                                                cmbDatabaseName.Items.AddRange(DBList.ToArray())
@@ -364,7 +364,7 @@ Public Class SQLConnectDialog
         If BackGroundThread Is System.Threading.Thread.CurrentThread Then Me.ConnectionInfo = TestBuilder
 
         If BackGroundThread Is System.Threading.Thread.CurrentThread Then
-            Invoke(New UiActionHandler(Sub()
+            Invoke(New MethodInvoker(Sub()
                                            ' OpenStatus is True on success and holds the error
                                            ' text on failure.
                                            If TypeOf OpenStatus Is Boolean AndAlso OpenStatus = True Then
