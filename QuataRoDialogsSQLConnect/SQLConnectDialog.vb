@@ -115,16 +115,14 @@ Public Class SQLConnectDialog
 
     Private Sub ThreadFrmControlsEnabled(ByVal enabled As Boolean, ByVal Status As String)
 
-        Dim enabled2 As Boolean = enabled
-        Dim status2 As String = Status
         Try
             ' The form may be disposed between this check and Invoke, and the empty Catch absorbs
             ' that.
             If Not (Me.IsDisposed) Then
                 If (Me.InvokeRequired) Then
-                    Me.Invoke(New MethodInvoker(Sub() FrmControlsEnabled(enabled2, status2)))
+                    Me.Invoke(New MethodInvoker(Sub() FrmControlsEnabled(enabled, Status)))
                 Else
-                    FrmControlsEnabled(enabled2, status2)
+                    FrmControlsEnabled(enabled, Status)
                 End If
             End If
         Catch
