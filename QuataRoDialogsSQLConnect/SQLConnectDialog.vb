@@ -142,7 +142,7 @@ Public Class SQLConnectDialog
 
     End Function
 
-    Private Sub cmbSQLServer_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles cmbSQLServer.DropDown
+    Private Sub cmbSQLServer_DropDown(ByVal sender As Object, ByVal e As EventArgs) Handles cmbSQLServer.DropDown
         If cmbSQLServer.Items.Count = 0 Then
             ' The list is empty while the search runs, so the drop-down is closed after this event
             ' has finished opening it.
@@ -236,7 +236,7 @@ Public Class SQLConnectDialog
 
     End Sub
 
-    Private Sub cmbDatabasename_Enter(sender As Object, e As EventArgs) Handles cmbDatabaseName.DropDown
+    Private Sub cmbDatabaseName_DropDown(sender As Object, e As EventArgs) Handles cmbDatabaseName.DropDown
         If cmbDatabaseName.Items.Count = 0 Then
             cmbDatabaseName.Items.Add(Messages.uiProgressStatusSearch)
             ThreadFrmControlsEnabled(False, String.Empty)
