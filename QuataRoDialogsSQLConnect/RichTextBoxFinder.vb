@@ -53,7 +53,7 @@ Public Class RichTextBoxFinder
 
     Private Sub Find(ByVal sender As Object, ByVal e As EventArgs)
 
-        Dim intFlags As RichTextBoxFinds = 0
+        Dim intFlags As RichTextBoxFinds = RichTextBoxFinds.None
         Dim intStart As Integer = 0
         Dim intLoc As Integer
 
