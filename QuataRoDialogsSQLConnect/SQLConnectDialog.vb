@@ -115,16 +115,14 @@ Public Class SQLConnectDialog
 
     Private Sub ThreadFrmControlsEnabled(ByVal enabled As Boolean, ByVal Status As String)
 
-        Dim enabled2 As Boolean = enabled
-        Dim status2 As String = Status
         Try
             ' The form may be disposed between this check and Invoke, and the empty Catch absorbs
             ' that.
             If Not (Me.IsDisposed) Then
                 If (Me.InvokeRequired) Then
-                    Me.Invoke(New UiActionHandler(Sub() FrmControlsEnabled(enabled2, status2)))
+                    Me.Invoke(New MethodInvoker(Sub() FrmControlsEnabled(enabled, Status)))
                 Else
-                    FrmControlsEnabled(enabled2, status2)
+                    FrmControlsEnabled(enabled, Status)
                 End If
             End If
         Catch
@@ -144,11 +142,11 @@ Public Class SQLConnectDialog
 
     End Function
 
-    Private Sub cmbSQLServer_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles cmbSQLServer.DropDown
+    Private Sub cmbSQLServer_DropDown(ByVal sender As Object, ByVal e As EventArgs) Handles cmbSQLServer.DropDown
         If cmbSQLServer.Items.Count = 0 Then
             ' The list is empty while the search runs, so the drop-down is closed after this event
             ' has finished opening it.
-            BeginInvoke(New UiActionHandler(Sub() cmbSQLServer.DroppedDown = False))
+            BeginInvoke(New MethodInvoker(Sub() cmbSQLServer.DroppedDown = False))
             cmbSQLServer.Items.Add(Messages.uiProgressStatusSearch)
             ThreadFrmControlsEnabled(False, Messages.uiProgressStatusSearch)
             Dim FillServerList As New Threading.Thread(AddressOf FillServerListThreaded)
@@ -172,7 +170,7 @@ Public Class SQLConnectDialog
         ' it to Nothing, and a newer job replaces it, so a thread that finishes late drops its
         ' result and leaves the controls as they are.
         If BackGroundThread Is System.Threading.Thread.CurrentThread Then
-            Invoke(New UiActionHandler(Sub()
+            Invoke(New MethodInvoker(Sub()
                                            If Servers IsNot Nothing Then
                                                cmbSQLServer.Items.Clear()
                                                ' The blank first entry lets the user go back to an
@@ -238,7 +236,7 @@ Public Class SQLConnectDialog
 
     End Sub
 
-    Private Sub cmbDatabasename_Enter(sender As Object, e As EventArgs) Handles cmbDatabaseName.DropDown
+    Private Sub cmbDatabaseName_DropDown(sender As Object, e As EventArgs) Handles cmbDatabaseName.DropDown
         If cmbDatabaseName.Items.Count = 0 Then
             cmbDatabaseName.Items.Add(Messages.uiProgressStatusSearch)
             ThreadFrmControlsEnabled(False, String.Empty)
@@ -271,7 +269,7 @@ Public Class SQLConnectDialog
         ' This is the same ownership check as for the server list. A failed open or query leaves
         ' DBList as Nothing, and the placeholder is cleared so the next drop-down lists again.
         If BackGroundThread Is System.Threading.Thread.CurrentThread Then
-            Invoke(New UiActionHandler(Sub()
+            Invoke(New MethodInvoker(Sub()
                                            If TypeOf DBList Is List(Of String) AndAlso Not SQLConnectWorker.CancellationPending Then
                                                cmbDatabaseName.Items.Clear()
                                                cmbDatabaseName.Items.AddRange(DBList.ToArray())
@@ -364,7 +362,7 @@ Public Class SQLConnectDialog
         If BackGroundThread Is System.Threading.Thread.CurrentThread Then Me.ConnectionInfo = TestBuilder
 
         If BackGroundThread Is System.Threading.Thread.CurrentThread Then
-            Invoke(New UiActionHandler(Sub()
+            Invoke(New MethodInvoker(Sub()
                                            ' OpenStatus is True on success and holds the error
                                            ' text on failure.
                                            If TypeOf OpenStatus Is Boolean AndAlso OpenStatus = True Then
