@@ -318,10 +318,8 @@ Public Class AggregatorEdit
         Dim lastconfig As String = GetConfigFile()
         Dim fallbackconfig As New FlowCollectorConfig
         Try
-            ' Loaded into a temporary so a throw leaves the default config in place, and saving
-            ' then writes a fresh file.
-            Dim tmpfallbackconfig As FlowCollectorConfig = Serializer.FromXMLFile(Of FlowCollectorConfig)(fallbackconfig, lastconfig)
-            fallbackconfig = tmpfallbackconfig
+            ' A throw leaves the default config in place, and saving then writes a fresh file.
+            fallbackconfig = Serializer.FromXMLFile(Of FlowCollectorConfig)(fallbackconfig, lastconfig)
         Catch
         End Try
 

@@ -67,8 +67,7 @@ Public Class ListViewState
         Try
             ' A missing or unreadable state file throws here and is caught, so the list keeps
             ' its designer layout.
-            Dim listState As ListViewState = FromFile(lv.Name)
-            Dim state As ListViewState = listState
+            Dim state As ListViewState = FromFile(lv.Name)
             For Each cd As KeyValuePair(Of String, String) In state.Columns
                 Dim data As String = cd.Value
                 ' Splitting "2:150" gives "2" for the display index and "150" for the width.
@@ -85,8 +84,7 @@ Public Class ListViewState
 
     Public Shared Sub RestoreOrder(ByVal lv As ObjectListView)
         Try
-            Dim listState As ListViewState = FromFile(lv.Name)
-            Dim state As ListViewState = listState
+            Dim state As ListViewState = FromFile(lv.Name)
             ' The layout is restored before the selection lookup, and the selection lookup
             ' only runs if this succeeds.
             lv.RestoreState(Convert.FromBase64String(state.Columns.Item("ObjectListViewData")))
