@@ -373,7 +373,7 @@ Public Class AggregatorEdit
         If xNode IsNot Nothing Then
             Try
                 If defVal.GetType Is GetType(String) Then
-                    Return CType(xNode.InnerText, String)
+                    Return xNode.InnerText
                 ElseIf defVal.GetType Is GetType(Integer) Or defVal.GetType Is GetType(Long) Then
                     Return Convert.ToInt32(xNode.InnerText)
                 ElseIf defVal.GetType Is GetType(Boolean) Then

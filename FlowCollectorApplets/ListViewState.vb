@@ -57,7 +57,7 @@ Public Class ListViewState
         Try
             ' With no selected row Item(0) throws and the empty Catch leaves out the
             ' "SelectedObject" entry, so the restore selects nothing.
-            Columns.Add("SelectedObject", CType(lv.SelectedObjects.Item(0), Object).ID)
+            Columns.Add("SelectedObject", lv.SelectedObjects.Item(0).ID)
         Catch
         End Try
         ToFile(lv.Name)
@@ -94,7 +94,7 @@ Public Class ListViewState
                 For Each item As Object In lv.Objects
                     ' IDs are compared as strings, and the first match is selected and
                     ' scrolled into view.
-                    If CType(item, Object).ID = SelectedObject Then
+                    If item.ID = SelectedObject Then
                         lv.SelectObject(item)
                         lv.EnsureModelVisible(item)
                         Return
