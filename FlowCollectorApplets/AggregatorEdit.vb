@@ -283,26 +283,26 @@ Public Class AggregatorEdit
         Try
             ' The current UI culture name fills {0}, so de-DE gives Aggregation_de-DE.xml. Without
             ' that file the neutral Aggregation.xml is used.
-            Dim Config As String = String.Format(System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "ConfigFiles", "Aggregation_{0}.xml"), Globalization.CultureInfo.CurrentUICulture.Name)
-            If IO.File.Exists(Config) = False Then
-                Config = Path.Combine(Application.StartupPath, "ConfigFiles", "Aggregation.xml")
+            Dim configFile As String = String.Format(System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "ConfigFiles", "Aggregation_{0}.xml"), Globalization.CultureInfo.CurrentUICulture.Name)
+            If IO.File.Exists(configFile) = False Then
+                configFile = Path.Combine(Application.StartupPath, "ConfigFiles", "Aggregation.xml")
             End If
             ' If reading fails, fields keeps the default instance and the list shows whatever it
             ' holds.
-            fields = Serializer.FromXMLFile(Of FieldsInfo)(fields, Config)
+            fields = Serializer.FromXMLFile(Of FieldsInfo)(fields, configFile)
         Catch
         End Try
 
-        Dim g_agfieldsCfg As New List(Of AggregateTemplateItem)
-        For Each templatefiedl As FieldInfo In fields.Fields
-            Dim T As New AggregateTemplateItem(templatefiedl.Type)
-            T.Description = templatefiedl.Description
-            T.DisplayName = templatefiedl.Name
-            T.TargetColumn = templatefiedl.Type.ToString
-            T.TargetColumnType = templatefiedl.DataType
-            g_agfieldsCfg.Add(T)
+        Dim items As New List(Of AggregateTemplateItem)
+        For Each field As FieldInfo In fields.Fields
+            Dim T As New AggregateTemplateItem(field.Type)
+            T.Description = field.Description
+            T.DisplayName = field.Name
+            T.TargetColumn = field.Type.ToString
+            T.TargetColumnType = field.DataType
+            items.Add(T)
         Next
-        Return g_agfieldsCfg
+        Return items
     End Function
     Private Sub Aggregation_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles AggregateFields.SelectedIndexChanged
         Dim selectrow As AggregateTemplateItem = CType(Me.AggregateFields.SelectedObject, AggregateTemplateItem)
