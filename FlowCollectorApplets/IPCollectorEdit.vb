@@ -340,15 +340,15 @@ Partial Public Class IPCollectorEdit
 
   End Sub
 
-  Private Sub ForceDecimalSeparator(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) _
+  Private Sub txtLogsFolder_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) _
     Handles txtLogsFolder.KeyPress
 
     Dim enc As Text.Encoding = System.Text.Encoding.Unicode
     Dim strChar As Char() = New Char(0) {}
     strChar(0) = e.KeyChar
-    Dim sDelimiter As Char = enc.GetChars(enc.GetBytes(strChar))(0)
+    Dim decodedChar As Char = enc.GetChars(enc.GetBytes(strChar))(0)
 
-    If e.KeyChar <> sDelimiter Then e.KeyChar = sDelimiter
+    If e.KeyChar <> decodedChar Then e.KeyChar = decodedChar
 
   End Sub
 
