@@ -283,26 +283,26 @@ Public Class AggregatorEdit
         Try
             ' The current UI culture name fills {0}, so de-DE gives Aggregation_de-DE.xml. Without
             ' that file the neutral Aggregation.xml is used.
-            Dim Config As String = String.Format(System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "ConfigFiles", "Aggregation_{0}.xml"), Globalization.CultureInfo.CurrentUICulture.Name)
-            If IO.File.Exists(Config) = False Then
-                Config = Path.Combine(Application.StartupPath, "ConfigFiles", "Aggregation.xml")
+            Dim configFile As String = String.Format(System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "ConfigFiles", "Aggregation_{0}.xml"), Globalization.CultureInfo.CurrentUICulture.Name)
+            If IO.File.Exists(configFile) = False Then
+                configFile = Path.Combine(Application.StartupPath, "ConfigFiles", "Aggregation.xml")
             End If
             ' If reading fails, fields keeps the default instance and the list shows whatever it
             ' holds.
-            fields = Serializer.FromXMLFile(Of FieldsInfo)(fields, Config)
+            fields = Serializer.FromXMLFile(Of FieldsInfo)(fields, configFile)
         Catch
         End Try
 
-        Dim g_agfieldsCfg As New List(Of AggregateTemplateItem)
-        For Each templatefiedl As FieldInfo In fields.Fields
-            Dim T As New AggregateTemplateItem(templatefiedl.Type)
-            T.Description = templatefiedl.Description
-            T.DisplayName = templatefiedl.Name
-            T.TargetColumn = templatefiedl.Type.ToString
-            T.TargetColumnType = templatefiedl.DataType
-            g_agfieldsCfg.Add(T)
+        Dim items As New List(Of AggregateTemplateItem)
+        For Each field As FieldInfo In fields.Fields
+            Dim T As New AggregateTemplateItem(field.Type)
+            T.Description = field.Description
+            T.DisplayName = field.Name
+            T.TargetColumn = field.Type.ToString
+            T.TargetColumnType = field.DataType
+            items.Add(T)
         Next
-        Return g_agfieldsCfg
+        Return items
     End Function
     Private Sub Aggregation_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles AggregateFields.SelectedIndexChanged
         Dim selectrow As AggregateTemplateItem = CType(Me.AggregateFields.SelectedObject, AggregateTemplateItem)
@@ -318,10 +318,8 @@ Public Class AggregatorEdit
         Dim lastconfig As String = GetConfigFile()
         Dim fallbackconfig As New FlowCollectorConfig
         Try
-            ' Loaded into a temporary so a throw leaves the default config in place, and saving
-            ' then writes a fresh file.
-            Dim tmpfallbackconfig As FlowCollectorConfig = Serializer.FromXMLFile(Of FlowCollectorConfig)(fallbackconfig, lastconfig)
-            fallbackconfig = tmpfallbackconfig
+            ' A throw leaves the default config in place, and saving then writes a fresh file.
+            fallbackconfig = Serializer.FromXMLFile(Of FlowCollectorConfig)(fallbackconfig, lastconfig)
         Catch
         End Try
 
@@ -375,7 +373,7 @@ Public Class AggregatorEdit
         If xNode IsNot Nothing Then
             Try
                 If defVal.GetType Is GetType(String) Then
-                    Return CType(xNode.InnerText, String)
+                    Return xNode.InnerText
                 ElseIf defVal.GetType Is GetType(Integer) Or defVal.GetType Is GetType(Long) Then
                     Return Convert.ToInt32(xNode.InnerText)
                 ElseIf defVal.GetType Is GetType(Boolean) Then

@@ -57,7 +57,7 @@ Public Class ListViewState
         Try
             ' With no selected row Item(0) throws and the empty Catch leaves out the
             ' "SelectedObject" entry, so the restore selects nothing.
-            Columns.Add("SelectedObject", CType(lv.SelectedObjects.Item(0), Object).ID)
+            Columns.Add("SelectedObject", lv.SelectedObjects.Item(0).ID)
         Catch
         End Try
         ToFile(lv.Name)
@@ -67,8 +67,7 @@ Public Class ListViewState
         Try
             ' A missing or unreadable state file throws here and is caught, so the list keeps
             ' its designer layout.
-            Dim listState As ListViewState = FromFile(lv.Name)
-            Dim state As ListViewState = listState
+            Dim state As ListViewState = FromFile(lv.Name)
             For Each cd As KeyValuePair(Of String, String) In state.Columns
                 Dim data As String = cd.Value
                 ' Splitting "2:150" gives "2" for the display index and "150" for the width.
@@ -85,8 +84,7 @@ Public Class ListViewState
 
     Public Shared Sub RestoreOrder(ByVal lv As ObjectListView)
         Try
-            Dim listState As ListViewState = FromFile(lv.Name)
-            Dim state As ListViewState = listState
+            Dim state As ListViewState = FromFile(lv.Name)
             ' The layout is restored before the selection lookup, and the selection lookup
             ' only runs if this succeeds.
             lv.RestoreState(Convert.FromBase64String(state.Columns.Item("ObjectListViewData")))
@@ -96,7 +94,7 @@ Public Class ListViewState
                 For Each item As Object In lv.Objects
                     ' IDs are compared as strings, and the first match is selected and
                     ' scrolled into view.
-                    If CType(item, Object).ID = SelectedObject Then
+                    If item.ID = SelectedObject Then
                         lv.SelectObject(item)
                         lv.EnsureModelVisible(item)
                         Return
