@@ -463,41 +463,41 @@ Public NotInheritable Class StorageSettingsApplet
         Select Case (cbTemplatePreset.SelectedIndex - 1)
             Case 0
                 newList = New List(Of TemplateType)
-                newList.Add(8)       'sourceIPv4Address
-                newList.Add(12)      'destinationIPv4Address
-                newList.Add(7)       'sourceTransportPort
-                newList.Add(11)      'destinationTransportPort
-                newList.Add(15)      'ipv4NextHopAddress
-                newList.Add(24)
-                newList.Add(23)
-                newList.Add(4)       'protocolIdentifier
-                newList.Add(5)
-                newList.Add(65000)
-                newList.Add(130)
+                newList.Add(TemplateType.IPV4_SRC_ADDR)
+                newList.Add(TemplateType.IPV4_DST_ADDR)
+                newList.Add(TemplateType.L4_SRC_PORT)
+                newList.Add(TemplateType.L4_DST_PORT)
+                newList.Add(TemplateType.IPV4_NEXT_HOP)
+                newList.Add(TemplateType.OUT_PKTS)
+                newList.Add(TemplateType.OUT_BYTES)
+                newList.Add(TemplateType.PROTOCOL)
+                newList.Add(TemplateType.IP_TOS)
+                newList.Add(TemplateType.RECORD_DATE)
+                newList.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
                 templateFields = newList
             Case 1, 2
                 newList2 = New List(Of TemplateType)
-                newList2.Add(8)       'sourceIPv4Address
-                newList2.Add(12)      'destinationIPv4Address
-                newList2.Add(7)       'sourceTransportPort
-                newList2.Add(11)      'destinationTransportPort
-                newList2.Add(15)      'ipv4NextHopAddress
-                newList2.Add(24)
-                newList2.Add(2)
-                newList2.Add(23)
-                newList2.Add(1)
-                newList2.Add(4)       'protocolIdentifier
-                newList2.Add(5)
-                newList2.Add(65000)
-                newList2.Add(130)
+                newList2.Add(TemplateType.IPV4_SRC_ADDR)
+                newList2.Add(TemplateType.IPV4_DST_ADDR)
+                newList2.Add(TemplateType.L4_SRC_PORT)
+                newList2.Add(TemplateType.L4_DST_PORT)
+                newList2.Add(TemplateType.IPV4_NEXT_HOP)
+                newList2.Add(TemplateType.OUT_PKTS)
+                newList2.Add(TemplateType.IN_PKTS)
+                newList2.Add(TemplateType.OUT_BYTES)
+                newList2.Add(TemplateType.IN_BYTES)
+                newList2.Add(TemplateType.PROTOCOL)
+                newList2.Add(TemplateType.IP_TOS)
+                newList2.Add(TemplateType.RECORD_DATE)
+                newList2.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
                 templateFields = newList2
             Case 3
                 templateFields = New List(Of TemplateType)
                 ' These are added first so they lead the column order, and the Contains check
                 ' below stops them being added a second time.
-                templateFields.Add(65000)
-                templateFields.Add(130)
-                templateFields.Add(131)
+                templateFields.Add(TemplateType.RECORD_DATE)
+                templateFields.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
+                templateFields.Add(TemplateType.EXPORTER_IPV6_ADDRESS)
                 Dim values As Array = [Enum].GetValues(GetType(TemplateV5Fields))
                 For Each value As Object In values
                     If Not templateFields.Contains(DirectCast(value, TemplateType)) Then
@@ -506,9 +506,9 @@ Public NotInheritable Class StorageSettingsApplet
                 Next
             Case 4
                 templateFields = New List(Of TemplateType)
-                templateFields.Add(65000)
-                templateFields.Add(130)
-                templateFields.Add(131)
+                templateFields.Add(TemplateType.RECORD_DATE)
+                templateFields.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
+                templateFields.Add(TemplateType.EXPORTER_IPV6_ADDRESS)
                 For Each fieldType As TemplateType In [Enum].GetValues(GetType(TemplateType))
                     ' Enum.GetValues returns values sorted by unsigned magnitude, so the first
                     ' value of 128 or more ends every lower one. The values of 128 and above added
