@@ -456,7 +456,6 @@ Public NotInheritable Class StorageSettingsApplet
 
     Private Sub cbTemplatePreset_SelectedValueChanged(sender As Object, e As EventArgs)
         Dim newList As List(Of TemplateType)
-        Dim newList2 As List(Of TemplateType)
         ' Index 0 means no preset, so subtracting 1 maps combo items 1 to 6 onto cases 0 to 5. For
         ' example, SelectedIndex 4 runs Case 3. Index 0, and the eighth item (index 7), fall to
         ' Case Else and keep the current selection.
@@ -476,21 +475,21 @@ Public NotInheritable Class StorageSettingsApplet
                 newList.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
                 templateFields = newList
             Case 1, 2
-                newList2 = New List(Of TemplateType)
-                newList2.Add(TemplateType.IPV4_SRC_ADDR)
-                newList2.Add(TemplateType.IPV4_DST_ADDR)
-                newList2.Add(TemplateType.L4_SRC_PORT)
-                newList2.Add(TemplateType.L4_DST_PORT)
-                newList2.Add(TemplateType.IPV4_NEXT_HOP)
-                newList2.Add(TemplateType.OUT_PKTS)
-                newList2.Add(TemplateType.IN_PKTS)
-                newList2.Add(TemplateType.OUT_BYTES)
-                newList2.Add(TemplateType.IN_BYTES)
-                newList2.Add(TemplateType.PROTOCOL)
-                newList2.Add(TemplateType.IP_TOS)
-                newList2.Add(TemplateType.RECORD_DATE)
-                newList2.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
-                templateFields = newList2
+                newList = New List(Of TemplateType)
+                newList.Add(TemplateType.IPV4_SRC_ADDR)
+                newList.Add(TemplateType.IPV4_DST_ADDR)
+                newList.Add(TemplateType.L4_SRC_PORT)
+                newList.Add(TemplateType.L4_DST_PORT)
+                newList.Add(TemplateType.IPV4_NEXT_HOP)
+                newList.Add(TemplateType.OUT_PKTS)
+                newList.Add(TemplateType.IN_PKTS)
+                newList.Add(TemplateType.OUT_BYTES)
+                newList.Add(TemplateType.IN_BYTES)
+                newList.Add(TemplateType.PROTOCOL)
+                newList.Add(TemplateType.IP_TOS)
+                newList.Add(TemplateType.RECORD_DATE)
+                newList.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
+                templateFields = newList
             Case 3
                 templateFields = New List(Of TemplateType)
                 ' These are added first so they lead the column order, and the Contains check
