@@ -160,7 +160,7 @@ Partial Class StorageSettingsApplet
         resources.ApplyResources(Me.btnTest, ResourceStrings.GetString(1690999716))
         Me.btnTest.Name = ResourceStrings.GetString(1690999716)
         Me.btnTest.UseVisualStyleBackColor = True
-        AddHandler Me.btnTest.Click, AddressOf btnListMyDatabasesRefresh_Click
+        AddHandler Me.btnTest.Click, AddressOf btnTest_Click
         '
         'llEnableNMAll
         '

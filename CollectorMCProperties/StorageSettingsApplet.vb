@@ -439,7 +439,7 @@ Public NotInheritable Class StorageSettingsApplet
         PopulateFields()
     End Sub
 
-    Private Sub btnListMyDatabasesRefresh_Click(sender As Object, e As EventArgs)
+    Private Sub btnTest_Click(sender As Object, e As EventArgs)
         Dim msg As String = String.Empty
         'Shows Wait cursor
         Me.Cursor = Cursors.WaitCursor
@@ -826,9 +826,9 @@ Public NotInheritable Class StorageSettingsApplet
 
     Private Sub btnCsvPathSelect_Click(sender As Object, e As EventArgs)
         ' A save dialog lets the user pick a CSV file that does not exist yet.
-        Using OpenFileDialog1 As New SaveFileDialog
-            If OpenFileDialog1.ShowDialog(Me) = DialogResult.OK Then
-                txtCsvPath.Text = OpenFileDialog1.FileName
+        Using saveDialog As New SaveFileDialog
+            If saveDialog.ShowDialog(Me) = DialogResult.OK Then
+                txtCsvPath.Text = saveDialog.FileName
             End If
         End Using
     End Sub
