@@ -57,7 +57,7 @@ Public NotInheritable Class ReportViewerApplet
             Try
                 ' If the folder is missing, the exception is swallowed and the list keeps only the
                 ' empty entry and the open-another entry.
-                files = Directory.GetFiles(Path.Combine(GetAppDataFolder(), ResourceStrings.GetString(1691002755)), ResourceStrings.GetString(1691000935))
+                files = Directory.GetFiles(Path.Combine(GetCommonDocumentsFolder(), ResourceStrings.GetString(1691002755)), ResourceStrings.GetString(1691000935))
 
                 Me.fClipList.Items.AddRange(files)
 
@@ -81,10 +81,8 @@ Public NotInheritable Class ReportViewerApplet
     Private Shared Function SHGetFolderPath(ByVal p0 As System.IntPtr, ByVal p1 As Integer, ByVal p2 As System.IntPtr, ByVal p3 As UInt32, <System.Runtime.InteropServices.Out()> ByVal p4 As System.Text.StringBuilder) As Integer
     End Function
 
-    Private Function GetAppDataFolder() As String
-        Dim CSIDL_COMMON_DOCUMENTS As Integer = &H2E
-
-        Return Environment.GetFolderPath(CType(CSIDL_COMMON_DOCUMENTS, Environment.SpecialFolder))
+    Private Function GetCommonDocumentsFolder() As String
+        Return Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)
     End Function
 
     Private Function PopupMenu(ByVal path As String) As Boolean Implements IManagementApplet.PopupMenu
