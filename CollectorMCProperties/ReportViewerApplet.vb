@@ -34,7 +34,7 @@ Public NotInheritable Class ReportViewerApplet
     End Function
 
     Dim fhost As IManagementHost
-    Private fClipPath As String
+    Private fConnectionString As String
     Private fStorage As FlowCollector.Aggregator.Standalone.StorageProperties
     Private fparameters As ReportParameterInfoCollection
 
@@ -44,7 +44,7 @@ Public NotInheritable Class ReportViewerApplet
             Me.fhost = host
             ' This starts as a host option, but Show replaces it with the storage connection
             ' string, which FillDataSources passes to every query.
-            Me.fClipPath = Convert.ToString(fhost.GetOption(ResourceStrings.GetString(1690998871)))
+            Me.fConnectionString = Convert.ToString(fhost.GetOption(ResourceStrings.GetString(1690998871)))
             Me.fReportViewer.Messages = New ReportViewerMessages
 
             Me.Label1.Visible = True
@@ -92,7 +92,7 @@ Public NotInheritable Class ReportViewerApplet
     ''' <summary>
     ''' Reads the collector configuration from the common folder. The aggregator options are stored
     ''' inside it as an XML string, so they are deserialized a second time. On any error a message
-    ''' is shown, fClipPath keeps its previous value and True is still returned.
+    ''' is shown, fConnectionString keeps its previous value and True is still returned.
     ''' </summary>
     Private Function Show(ByVal path As String) As Boolean Implements IManagementApplet.Show
         Dim clipsPath As String
@@ -112,7 +112,7 @@ Public NotInheritable Class ReportViewerApplet
             ASOptions = SerializeExtensions.Serializer.FromXML(Of FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration)(ASOptions, configuration.AggregatorSpecialOptions)
             Me.fStorage = ASOptions.Storage
 
-            Me.fClipPath = Me.fStorage.ConnectionString
+            Me.fConnectionString = Me.fStorage.ConnectionString
 
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
@@ -316,7 +316,7 @@ Public NotInheritable Class ReportViewerApplet
             ' Itera el arreglo de los dataSets definidos.
             For Each dataSourceName In dataSources
                 ' Leer los datos del dataSet dado
-                Dim dataTable As DataTable = da.GetQueryData(dataSourceName, reportParameters, Me.fClipPath)
+                Dim dataTable As DataTable = da.GetQueryData(dataSourceName, reportParameters, Me.fConnectionString)
                 If dataTable Is Nothing Then
                     Exit Sub
                 End If
