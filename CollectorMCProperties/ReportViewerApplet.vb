@@ -95,18 +95,16 @@ Public NotInheritable Class ReportViewerApplet
     ''' is shown, fConnectionString keeps its previous value and True is still returned.
     ''' </summary>
     Private Function Show(ByVal path As String) As Boolean Implements IManagementApplet.Show
-        Dim clipsPath As String
-        Dim doc As XmlDocument
-        Dim commonformsPath As String
+        Dim commonFolder As String
+        Dim configFile As String
         Try
 
-            doc = New XmlDocument
-            clipsPath = CollectorCommonPath.GetQuataRoCommonFolder()
+            commonFolder = CollectorCommonPath.GetQuataRoCommonFolder()
 
-            commonformsPath = System.IO.Path.Combine(clipsPath, ResourceStrings.GetString(1690998788))
+            configFile = System.IO.Path.Combine(commonFolder, ResourceStrings.GetString(1690998788))
 
             Dim configuration As New FlowCollectorConfig()
-            configuration = SerializeExtensions.Serializer.FromXMLFile(Of FlowCollectorConfig)(configuration, commonformsPath)
+            configuration = SerializeExtensions.Serializer.FromXMLFile(Of FlowCollectorConfig)(configuration, configFile)
 
             Dim ASOptions As New FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration()
             ASOptions = SerializeExtensions.Serializer.FromXML(Of FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration)(ASOptions, configuration.AggregatorSpecialOptions)
