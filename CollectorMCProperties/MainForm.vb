@@ -87,28 +87,28 @@ Public NotInheritable Class MainForm
         If _currentApplet Is Nothing OrElse _currentApplet.CanHide Then
             For Each content In _applets
                 If content.CanProcess(name) Then
-                    SomeAppletFound(content, name)
+                    ShowApplet(content, name)
                 End If
             Next
         End If
     End Sub
 
-    Private Sub SomeAppletFound(ByVal content As IManagementApplet, ByVal scValue As String)
+    Private Sub ShowApplet(ByVal applet As IManagementApplet, ByVal key As String)
         If _currentApplet IsNot Nothing Then
             _currentApplet.Hide()
             TryCast(_currentApplet, UserControl).Visible = False
         End If
-        content.Show(scValue)
+        applet.Show(key)
 
-        _currentApplet = content
+        _currentApplet = applet
         TryCast(_currentApplet, UserControl).Visible = True
 
         ' Changing SelectedNode raises AfterSelect again, and that pass finds a matching tag, so
         ' it goes no deeper. Only top-level nodes are searched.
-        If _treeMain.SelectedNode.Tag.ToString <> scValue Then
+        If _treeMain.SelectedNode.Tag.ToString <> key Then
             Dim n As TreeNode
             For Each n In _treeMain.Nodes
-                If n.Tag.ToString = scValue Then
+                If n.Tag.ToString = key Then
                     _treeMain.SelectedNode = n
                     Exit For
                 End If
@@ -242,7 +242,7 @@ Public NotInheritable Class MainForm
         If _currentApplet Is Nothing OrElse _currentApplet.CanHide Then
             For Each content In _applets
                 If content.CanProcess(e.Node.Tag.ToString) Then
-                    SomeAppletFound(content, e.Node.Tag.ToString)
+                    ShowApplet(content, e.Node.Tag.ToString)
                     ' The first applet that accepts the tag wins.
                     Return
                 End If
