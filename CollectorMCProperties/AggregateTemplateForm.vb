@@ -1,7 +1,7 @@
 Imports FlowCollector.Applets
 
 Public Class AggregateTemplateForm
-    Private mTableName As EnumStorageType
+    Private mStorageType As EnumStorageType
     Private mResultName As String
     Private mSourceColumns As List(Of AggregateTemplateItem)
     Private mConnectionString As String = String.Empty 'Storage connection string
@@ -20,7 +20,7 @@ Public Class AggregateTemplateForm
         InitializeComponent()
 
         mConnectionString = StorageConnectionString
-        mTableName = sType
+        mStorageType = sType
         LoadSourceColumns(ListOfColumns, FieldsCollection)
     End Sub
 
@@ -70,11 +70,11 @@ Public Class AggregateTemplateForm
         TableName = txtTableName.Text
         If Not String.IsNullOrEmpty(TableName) Then
             ' Check if table exists
-            If TableExists(TableName, mTableName, mConnectionString) Then
+            If TableExists(TableName, mStorageType, mConnectionString) Then
                 If MessageBox.Show(Me, UiStrings.GetResourceString29(), Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                     ' If table and view and procedure exists ask for overwrite 
                     If MessageBox.Show(Me, UiStrings.GetResourceString16(), Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.Yes Then
-                        If Not TableEverythingExists(TableName, mTableName, mConnectionString) Then
+                        If Not TableEverythingExists(TableName, mStorageType, mConnectionString) Then
                             ShowError(txtTableName, UiStrings.GetResourceString27())
                         End If
                     Else
@@ -86,8 +86,8 @@ Public Class AggregateTemplateForm
             End If
             If olvQueryColumns.Items.Count > 0 Then
                 SetTableName(TableName)
-                Strategy = String.Format(ResourceStrings.GetString(1690993487), GetTableName, MapColumnTypes(mSourceColumns), GetStrategy(mTableName, cmbPrimaryKeys.SelectedIndex))
-                Select Case mTableName
+                Strategy = String.Format(ResourceStrings.GetString(1690993487), GetTableName, MapColumnTypes(mSourceColumns), GetStrategy(mStorageType, cmbPrimaryKeys.SelectedIndex))
+                Select Case mStorageType
                     Case EnumStorageType.SqlDatabase
                         Return CreateAggregattionSQLServer(Strategy)
                     Case EnumStorageType.MySqlDatabase
@@ -104,18 +104,18 @@ Public Class AggregateTemplateForm
         Return False
     End Function
 
-    Private Function GetStrategy(ByVal tableName As EnumStorageType, ByVal sIndex As Integer) As String
+    Private Function GetStrategy(ByVal storageType As EnumStorageType, ByVal sIndex As Integer) As String
         Select Case sIndex
             Case 0
                 Return String.Empty
             Case 1
-                If tableName = EnumStorageType.SqlDatabase Then
+                If storageType = EnumStorageType.SqlDatabase Then
                     Return " WITH PRIMARY KEY"
                 Else
                     Return "PRIMARY KEY (idx)"
                 End If
             Case 2
-                If tableName = EnumStorageType.SqlDatabase Then
+                If storageType = EnumStorageType.SqlDatabase Then
                     Return " WITH UNIQUE KEY"
                 Else
                     Return "PRIMARY KEY (idx)"
@@ -148,7 +148,7 @@ Public Class AggregateTemplateForm
     End Function
 
     Private Sub CreateAggregationObjects(ByVal Connection As SqlClient.SqlConnection)
-        If mTableName = EnumStorageType.SqlDatabase Then
+        If mStorageType = EnumStorageType.SqlDatabase Then
             Dim Script As String = String.Empty
             Dim ResultTable As String = txtTableName.Text
             Dim ColumnList As New System.Text.StringBuilder()
@@ -318,7 +318,7 @@ Public Class AggregateTemplateForm
 
     Private Sub AggregateTemplateForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         cmbPrimaryKeys.SelectedIndex = 0
-        If mTableName = EnumStorageType.SqlDatabase Then
+        If mStorageType = EnumStorageType.SqlDatabase Then
             chkDropIfExists.Checked = True
         Else
             chkDropIfExists.Enabled = False
