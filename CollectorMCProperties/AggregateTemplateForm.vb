@@ -25,9 +25,6 @@ Public Class AggregateTemplateForm
     End Sub
 
     Private Sub LoadSourceColumns(ByVal ListOfColumns As List(Of TemplateType), ByVal FieldsCollection As List(Of AggregateTemplateItem))
-        Dim rm As System.Resources.ResourceManager
-        rm = New System.Resources.ResourceManager("CollectorMC.MainStrings", System.Reflection.Assembly.GetExecutingAssembly())
-
         ColumnHeader1.AspectGetter = Function(rowObject As Object) CType(rowObject, AggregateTemplateItem).FlowField
         ColumnHeader2.AspectGetter = Function(rowObject As Object)
                                          Dim TargetColumn As String = CType(rowObject, AggregateTemplateItem).TargetColumn
@@ -51,10 +48,7 @@ Public Class AggregateTemplateForm
         ' Show the wait cursor
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         If ProcessQuery() = True Then
-            Dim Confirmation As String = UiStrings.GetResourceString28()
-            Dim o As DialogResult
-
-            o = MessageBox.Show(String.Format(Confirmation, Me.GetTableName), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(String.Format(UiStrings.GetResourceString28(), Me.GetTableName), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         Else
@@ -214,8 +208,6 @@ Public Class AggregateTemplateForm
     Private Sub DeleteTable(ByVal TableName As String)
         Try
             Using locConnection As New Data.SqlClient.SqlConnection(mConnectionString)
-                Dim rm As System.Resources.ResourceManager
-                rm = New System.Resources.ResourceManager("CollectorMC.MainStrings", System.Reflection.Assembly.GetExecutingAssembly())
                 locConnection.Open()
                 Dim sqlCreate As New Data.SqlClient.SqlCommand(String.Format("drop table [{0}]", TableName), locConnection)
                 sqlCreate.ExecuteNonQuery()
