@@ -102,7 +102,7 @@ Partial Class MainForm
         '
         '_toolbarRun
         '
-        Me._toolbarRun.Image = CType(LocalizedResources.GetErrorImage(), System.Drawing.Image)
+        Me._toolbarRun.Image = LocalizedResources.GetErrorImage()
         resources.ApplyResources(Me._toolbarRun, "_toolbarRun")
         Me._toolbarRun.Name = "_toolbarRun"
         AddHandler Me._toolbarRun.Click, AddressOf Me.toolbarButton_Click
@@ -124,7 +124,7 @@ Partial Class MainForm
         '
         Me._buttonHistory.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
         Me._buttonHistory.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me._buttonHistory.Image = CType(LocalizedResources.GetWarningImage(), System.Drawing.Image)
+        Me._buttonHistory.Image = LocalizedResources.GetWarningImage()
         resources.ApplyResources(Me._buttonHistory, "_buttonHistory")
         Me._buttonHistory.Name = "_buttonHistory"
         AddHandler Me._buttonHistory.Click, AddressOf Me._about_Click
@@ -132,7 +132,7 @@ Partial Class MainForm
         '_logUpButton
         '
         Me._logUpButton.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
-        Me._logUpButton.Image = CType(ImageResources.GetSearchImage(), System.Drawing.Image)
+        Me._logUpButton.Image = ImageResources.GetSearchImage()
         resources.ApplyResources(Me._logUpButton, "_logUpButton")
         Me._logUpButton.Name = "_logUpButton"
         AddHandler Me._logUpButton.Click, AddressOf Me._activate_Click
@@ -140,7 +140,7 @@ Partial Class MainForm
         '_logDownButton
         '
         Me._logDownButton.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
-        Me._logDownButton.Image = CType(ImageResources.GetDownImage(), System.Drawing.Image)
+        Me._logDownButton.Image = ImageResources.GetDownImage()
         resources.ApplyResources(Me._logDownButton, "_logDownButton")
         Me._logDownButton.Name = "_logDownButton"
         AddHandler Me._logDownButton.Click, AddressOf Me._mnuHelp_Click
@@ -152,7 +152,7 @@ Partial Class MainForm
         '
         '_toolbarRelayAdmin
         '
-        Me._toolbarRelayAdmin.Image = CType(ImageResources.GetSearchImage(), System.Drawing.Image)
+        Me._toolbarRelayAdmin.Image = ImageResources.GetSearchImage()
         resources.ApplyResources(Me._toolbarRelayAdmin, "_toolbarRelayAdmin")
         Me._toolbarRelayAdmin.Name = "_toolbarRelayAdmin"
         AddHandler Me._toolbarRelayAdmin.Click, AddressOf Me._history_Click
