@@ -21,8 +21,8 @@ End Class
 Friend NotInheritable Class ReportDataLoader
 
     Private configFileName As String
-    Private dsm As System.Collections.Generic.Dictionary(Of String, ConnectionEntry)
-    Private rsm As System.Collections.Generic.Dictionary(Of String, ReportQueryDefinition)
+    Private connections As System.Collections.Generic.Dictionary(Of String, ConnectionEntry)
+    Private reports As System.Collections.Generic.Dictionary(Of String, ReportQueryDefinition)
 
     Public Sub New(ByVal configFileName As String)
         Me.configFileName = configFileName
@@ -40,11 +40,11 @@ Friend NotInheritable Class ReportDataLoader
         Dim configuration As System.Xml.XmlNode = configFile.SelectSingleNode("configuration")
         Dim dbConnection As System.Xml.XmlNode = configuration.SelectSingleNode("collectorsetting/dbconnection")
         Dim connectionString As String = dbConnection.InnerText
-        Me.dsm.Add(Name, New ConnectionEntry(connectionString))
+        Me.connections.Add(Name, New ConnectionEntry(connectionString))
     End Sub
 
     Private Sub LoadConnectionSections(ByVal configFile As Xml.XmlDocument, ByVal xmlnsManager As System.Xml.XmlNamespaceManager)
-        Me.dsm = New System.Collections.Generic.Dictionary(Of String, ConnectionEntry)
+        Me.connections = New System.Collections.Generic.Dictionary(Of String, ConnectionEntry)
         Dim dataSourceSection As Xml.XmlNode = configFile.SelectSingleNode("configuration/datasourceconnectionstrings", xmlnsManager)
         ' A missing section leaves an empty dictionary, not Nothing, so later lookups throw
         ' KeyNotFoundException.
@@ -66,13 +66,13 @@ Friend NotInheritable Class ReportDataLoader
             Else
                 Dim defaultConnection = usersettings.SelectSingleNode("connectionstring", xmlnsManager)
                 Dim connectionString As String = defaultConnection.InnerText
-                Me.dsm.Add(vName, New ConnectionEntry(connectionString))
+                Me.connections.Add(vName, New ConnectionEntry(connectionString))
             End If
         Next
     End Sub
 
     Private Sub LoadReportSections(ByVal configFile As Xml.XmlDocument, ByVal xmlnsManager As System.Xml.XmlNamespaceManager)
-        Me.rsm = New System.Collections.Generic.Dictionary(Of String, ReportQueryDefinition)
+        Me.reports = New System.Collections.Generic.Dictionary(Of String, ReportQueryDefinition)
         Dim repsection As Xml.XmlNode = configFile.SelectSingleNode("configuration/reports", xmlnsManager)
         If repsection Is Nothing Then
             Return
@@ -107,7 +107,7 @@ Friend NotInheritable Class ReportDataLoader
             End If
             Dim reporsetting As New ReportQueryDefinition(datasource, sqlcmd)
             reporsetting.ParametersSettings = parameterlist
-            Me.rsm.Add(vName, reporsetting)
+            Me.reports.Add(vName, reporsetting)
         Next
     End Sub
 
@@ -126,9 +126,9 @@ Friend NotInheritable Class ReportDataLoader
     Public Function GetQueryData(ByVal key As String, ByVal reportParameters As Microsoft.Reporting.WinForms.ReportParameterInfoCollection, ByVal defaultConnectionSetting As String) As System.Data.DataTable
         ' An unknown key throws KeyNotFoundException. Once ReportData is set, later calls return
         ' that same table whatever reportParameters hold, until Load builds new definitions.
-        Dim reportSetting As ReportQueryDefinition = Me.rsm.Item(key)
+        Dim reportSetting As ReportQueryDefinition = Me.reports.Item(key)
         If reportSetting.ReportData Is Nothing Then
-            Dim cs As ConnectionEntry = Me.dsm(reportSetting.DataSourceName)
+            Dim cs As ConnectionEntry = Me.connections(reportSetting.DataSourceName)
             ' The connection is built from the data source's own string (defaultConnectionSetting when
             ' that is empty) and kept on the entry. Later reports on the same data source reuse it.
             If cs.Connection Is Nothing Then
@@ -180,14 +180,14 @@ Friend NotInheritable Class ReportDataLoader
     ''' runs again.
     ''' </summary>
     Public Sub CloseConnections()
-        For Each entry As ConnectionEntry In Me.dsm.Values
+        For Each entry As ConnectionEntry In Me.connections.Values
             If entry.Connection Is Nothing Then
                 Continue For
             End If
             entry.Connection.Close()
         Next
-        Me.dsm = Nothing
-        Me.rsm = Nothing
+        Me.connections = Nothing
+        Me.reports = Nothing
     End Sub
 
 End Class
