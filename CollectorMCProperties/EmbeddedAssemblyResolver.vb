@@ -46,11 +46,11 @@ Friend Module EmbeddedAssemblyResolver
 
             For Each entry As String In entries
                 Dim parts As String() = entry.Split("|"c)
-                Dim smp As New EmbeddedAssembly(parts(0))
+                Dim embedded As New EmbeddedAssembly(parts(0))
 
                 For index As Integer = 1 To parts.Length - 1
                     Dim key As String = parts(index)
-                    list.Add(key, smp)
+                    list.Add(key, embedded)
                 Next
             Next
 
