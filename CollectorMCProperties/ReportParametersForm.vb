@@ -43,12 +43,11 @@ Friend NotInheritable Class ReportParametersForm
     End Sub
 
     Private Sub vrvr_btnValidate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim aceStates As DataGridViewElementStates = DataGridViewElementStates.Visible
-        Dim ixx As Integer = vrvr_dgvParameters.Rows.GetRowCount(aceStates)
+        Dim rowCount As Integer = vrvr_dgvParameters.Rows.GetRowCount(DataGridViewElementStates.Visible)
 
-        Dim aryParms(ixx - 1) As ReportParameter
+        Dim aryParms(rowCount - 1) As ReportParameter
 
-        For iyy As Integer = 0 To ixx - 1
+        For iyy As Integer = 0 To rowCount - 1
             aryParms(iyy) = New ReportParameter
 
             Dim aceParamInfo As ReportParameterInfo = CType(vrvr_dgvParameters.Rows(iyy).Tag, ReportParameterInfo)
