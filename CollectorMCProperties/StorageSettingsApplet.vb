@@ -150,11 +150,11 @@ Public NotInheritable Class StorageSettingsApplet
     ''' <param name="lv">Listview to filter</param>
     ''' <param name="find">Filter pattern</param>
     Private Sub ApplyFilter(lv As ObjectListView, find As String)
-        ReplaceInWildcardMatcher(lv, find, StringComparison.CurrentCultureIgnoreCase)
+        InstallTextFilter(lv, find, StringComparison.CurrentCultureIgnoreCase)
     End Sub
 
 
-    Private Sub ReplaceInWildcardMatcher(ByVal lv As ObjectListView, ByVal pattern As String, ByVal compare As StringComparison)
+    Private Sub InstallTextFilter(ByVal lv As ObjectListView, ByVal pattern As String, ByVal compare As StringComparison)
         ' Create a filter that checks every cell (not just the primary column)
         ' and tell it to highlight matches in any of them
         Dim filter As TextMatchFilter = Nothing
