@@ -59,7 +59,7 @@ Public Class AggregateTemplateForm
 
     Private Function ProcessQuery() As Boolean
         Dim TableName As String = String.Empty
-        Dim Strategy As String
+        Dim CreateTableSql As String
         ' Check table name
         TableName = txtTableName.Text
         If Not String.IsNullOrEmpty(TableName) Then
@@ -80,12 +80,12 @@ Public Class AggregateTemplateForm
             End If
             If olvQueryColumns.Items.Count > 0 Then
                 SetTableName(TableName)
-                Strategy = String.Format(ResourceStrings.GetString(1690993487), GetTableName, MapColumnTypes(mSourceColumns), GetStrategy(mStorageType, cmbPrimaryKeys.SelectedIndex))
+                CreateTableSql = String.Format(ResourceStrings.GetString(1690993487), GetTableName, MapColumnTypes(mSourceColumns), GetStrategy(mStorageType, cmbPrimaryKeys.SelectedIndex))
                 Select Case mStorageType
                     Case EnumStorageType.SqlDatabase
-                        Return CreateAggregattionSQLServer(Strategy)
+                        Return CreateAggregattionSQLServer(CreateTableSql)
                     Case EnumStorageType.MySqlDatabase
-                        Return CreateAggregattionMySQL(Strategy)
+                        Return CreateAggregattionMySQL(CreateTableSql)
                     Case Else
                         Throw New Exception("Not supported")
                 End Select
@@ -118,11 +118,11 @@ Public Class AggregateTemplateForm
         Return String.Empty
     End Function
 
-    Private Function CreateAggregattionSQLServer(ByVal Strategy As String) As Boolean
+    Private Function CreateAggregattionSQLServer(ByVal CreateTableSql As String) As Boolean
         Try
             Using locConnection As New SqlClient.SqlConnection(mConnectionString)
                 locConnection.Open()
-                Dim sqlCreate As New SqlClient.SqlCommand(Strategy, locConnection)
+                Dim sqlCreate As New SqlClient.SqlCommand(CreateTableSql, locConnection)
                 sqlCreate.ExecuteNonQuery()
                 If chkDropIfExists.Checked Then
                     CreateAggregationObjects(locConnection)
@@ -184,11 +184,11 @@ Public Class AggregateTemplateForm
         End If
     End Sub
 
-    Private Function CreateAggregattionMySQL(ByVal Strategy As String) As Boolean
+    Private Function CreateAggregattionMySQL(ByVal CreateTableSql As String) As Boolean
         Try
             Using locConnection As New MySql.Data.MySqlClient.MySqlConnection(mConnectionString)
                 locConnection.Open()
-                Dim sqlCreate As New MySql.Data.MySqlClient.MySqlCommand(Strategy, locConnection)
+                Dim sqlCreate As New MySql.Data.MySqlClient.MySqlCommand(CreateTableSql, locConnection)
                 sqlCreate.ExecuteNonQuery()
             End Using
             Return True
