@@ -1,7 +1,7 @@
 Imports FlowCollector.Applets
 
 Public Class AggregateTemplateForm
-    Private mTableName As EnumStorageType
+    Private mStorageType As EnumStorageType
     Private mResultName As String
     Private mSourceColumns As List(Of AggregateTemplateItem)
     Private mConnectionString As String = String.Empty 'Storage connection string
@@ -20,14 +20,11 @@ Public Class AggregateTemplateForm
         InitializeComponent()
 
         mConnectionString = StorageConnectionString
-        mTableName = sType
+        mStorageType = sType
         LoadSourceColumns(ListOfColumns, FieldsCollection)
     End Sub
 
     Private Sub LoadSourceColumns(ByVal ListOfColumns As List(Of TemplateType), ByVal FieldsCollection As List(Of AggregateTemplateItem))
-        Dim rm As System.Resources.ResourceManager
-        rm = New System.Resources.ResourceManager("CollectorMC.MainStrings", System.Reflection.Assembly.GetExecutingAssembly())
-
         ColumnHeader1.AspectGetter = Function(rowObject As Object) CType(rowObject, AggregateTemplateItem).FlowField
         ColumnHeader2.AspectGetter = Function(rowObject As Object)
                                          Dim TargetColumn As String = CType(rowObject, AggregateTemplateItem).TargetColumn
@@ -51,10 +48,7 @@ Public Class AggregateTemplateForm
         ' Show the wait cursor
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         If ProcessQuery() = True Then
-            Dim Confirmation As String = UiStrings.GetResourceString28()
-            Dim o As DialogResult
-
-            o = MessageBox.Show(String.Format(Confirmation, Me.GetTableName), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(String.Format(UiStrings.GetResourceString28(), Me.GetTableName), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         Else
@@ -65,16 +59,16 @@ Public Class AggregateTemplateForm
 
     Private Function ProcessQuery() As Boolean
         Dim TableName As String = String.Empty
-        Dim Strategy As String
+        Dim CreateTableSql As String
         ' Check table name
         TableName = txtTableName.Text
         If Not String.IsNullOrEmpty(TableName) Then
             ' Check if table exists
-            If TableExists(TableName, mTableName, mConnectionString) Then
+            If TableExists(TableName, mStorageType, mConnectionString) Then
                 If MessageBox.Show(Me, UiStrings.GetResourceString29(), Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                     ' If table and view and procedure exists ask for overwrite 
                     If MessageBox.Show(Me, UiStrings.GetResourceString16(), Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.Yes Then
-                        If Not TableEverythingExists(TableName, mTableName, mConnectionString) Then
+                        If Not TableEverythingExists(TableName, mStorageType, mConnectionString) Then
                             ShowError(txtTableName, UiStrings.GetResourceString27())
                         End If
                     Else
@@ -86,12 +80,12 @@ Public Class AggregateTemplateForm
             End If
             If olvQueryColumns.Items.Count > 0 Then
                 SetTableName(TableName)
-                Strategy = String.Format(ResourceStrings.GetString(1690993487), GetTableName, MapColumnTypes(mSourceColumns), GetStrategy(mTableName, cmbPrimaryKeys.SelectedIndex))
-                Select Case mTableName
+                CreateTableSql = String.Format(ResourceStrings.GetString(1690993487), GetTableName, MapColumnTypes(mSourceColumns), GetStrategy(mStorageType, cmbPrimaryKeys.SelectedIndex))
+                Select Case mStorageType
                     Case EnumStorageType.SqlDatabase
-                        Return CreateAggregattionSQLServer(Strategy)
+                        Return CreateAggregattionSQLServer(CreateTableSql)
                     Case EnumStorageType.MySqlDatabase
-                        Return CreateAggregattionMySQL(Strategy)
+                        Return CreateAggregattionMySQL(CreateTableSql)
                     Case Else
                         Throw New Exception("Not supported")
                 End Select
@@ -104,18 +98,18 @@ Public Class AggregateTemplateForm
         Return False
     End Function
 
-    Private Function GetStrategy(ByVal tableName As EnumStorageType, ByVal sIndex As Integer) As String
+    Private Function GetStrategy(ByVal storageType As EnumStorageType, ByVal sIndex As Integer) As String
         Select Case sIndex
             Case 0
                 Return String.Empty
             Case 1
-                If tableName = EnumStorageType.SqlDatabase Then
+                If storageType = EnumStorageType.SqlDatabase Then
                     Return " WITH PRIMARY KEY"
                 Else
                     Return "PRIMARY KEY (idx)"
                 End If
             Case 2
-                If tableName = EnumStorageType.SqlDatabase Then
+                If storageType = EnumStorageType.SqlDatabase Then
                     Return " WITH UNIQUE KEY"
                 Else
                     Return "PRIMARY KEY (idx)"
@@ -124,11 +118,11 @@ Public Class AggregateTemplateForm
         Return String.Empty
     End Function
 
-    Private Function CreateAggregattionSQLServer(ByVal Strategy As String) As Boolean
+    Private Function CreateAggregattionSQLServer(ByVal CreateTableSql As String) As Boolean
         Try
             Using locConnection As New SqlClient.SqlConnection(mConnectionString)
                 locConnection.Open()
-                Dim sqlCreate As New SqlClient.SqlCommand(Strategy, locConnection)
+                Dim sqlCreate As New SqlClient.SqlCommand(CreateTableSql, locConnection)
                 sqlCreate.ExecuteNonQuery()
                 If chkDropIfExists.Checked Then
                     CreateAggregationObjects(locConnection)
@@ -148,7 +142,7 @@ Public Class AggregateTemplateForm
     End Function
 
     Private Sub CreateAggregationObjects(ByVal Connection As SqlClient.SqlConnection)
-        If mTableName = EnumStorageType.SqlDatabase Then
+        If mStorageType = EnumStorageType.SqlDatabase Then
             Dim Script As String = String.Empty
             Dim ResultTable As String = txtTableName.Text
             Dim ColumnList As New System.Text.StringBuilder()
@@ -190,11 +184,11 @@ Public Class AggregateTemplateForm
         End If
     End Sub
 
-    Private Function CreateAggregattionMySQL(ByVal Strategy As String) As Boolean
+    Private Function CreateAggregattionMySQL(ByVal CreateTableSql As String) As Boolean
         Try
             Using locConnection As New MySql.Data.MySqlClient.MySqlConnection(mConnectionString)
                 locConnection.Open()
-                Dim sqlCreate As New MySql.Data.MySqlClient.MySqlCommand(Strategy, locConnection)
+                Dim sqlCreate As New MySql.Data.MySqlClient.MySqlCommand(CreateTableSql, locConnection)
                 sqlCreate.ExecuteNonQuery()
             End Using
             Return True
@@ -214,8 +208,6 @@ Public Class AggregateTemplateForm
     Private Sub DeleteTable(ByVal TableName As String)
         Try
             Using locConnection As New Data.SqlClient.SqlConnection(mConnectionString)
-                Dim rm As System.Resources.ResourceManager
-                rm = New System.Resources.ResourceManager("CollectorMC.MainStrings", System.Reflection.Assembly.GetExecutingAssembly())
                 locConnection.Open()
                 Dim sqlCreate As New Data.SqlClient.SqlCommand(String.Format("drop table [{0}]", TableName), locConnection)
                 sqlCreate.ExecuteNonQuery()
@@ -318,7 +310,7 @@ Public Class AggregateTemplateForm
 
     Private Sub AggregateTemplateForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         cmbPrimaryKeys.SelectedIndex = 0
-        If mTableName = EnumStorageType.SqlDatabase Then
+        If mStorageType = EnumStorageType.SqlDatabase Then
             chkDropIfExists.Checked = True
         Else
             chkDropIfExists.Enabled = False

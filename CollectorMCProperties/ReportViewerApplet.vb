@@ -34,7 +34,7 @@ Public NotInheritable Class ReportViewerApplet
     End Function
 
     Dim fhost As IManagementHost
-    Private fClipPath As String
+    Private fConnectionString As String
     Private fStorage As FlowCollector.Aggregator.Standalone.StorageProperties
     Private fparameters As ReportParameterInfoCollection
 
@@ -44,7 +44,7 @@ Public NotInheritable Class ReportViewerApplet
             Me.fhost = host
             ' This starts as a host option, but Show replaces it with the storage connection
             ' string, which FillDataSources passes to every query.
-            Me.fClipPath = Convert.ToString(fhost.GetOption(ResourceStrings.GetString(1690998871)))
+            Me.fConnectionString = Convert.ToString(fhost.GetOption(ResourceStrings.GetString(1690998871)))
             Me.fReportViewer.Messages = New ReportViewerMessages
 
             Me.Label1.Visible = True
@@ -57,7 +57,7 @@ Public NotInheritable Class ReportViewerApplet
             Try
                 ' If the folder is missing, the exception is swallowed and the list keeps only the
                 ' empty entry and the open-another entry.
-                files = Directory.GetFiles(Path.Combine(GetAppDataFolder(), ResourceStrings.GetString(1691002755)), ResourceStrings.GetString(1691000935))
+                files = Directory.GetFiles(Path.Combine(GetCommonDocumentsFolder(), ResourceStrings.GetString(1691002755)), ResourceStrings.GetString(1691000935))
 
                 Me.fClipList.Items.AddRange(files)
 
@@ -81,10 +81,8 @@ Public NotInheritable Class ReportViewerApplet
     Private Shared Function SHGetFolderPath(ByVal p0 As System.IntPtr, ByVal p1 As Integer, ByVal p2 As System.IntPtr, ByVal p3 As UInt32, <System.Runtime.InteropServices.Out()> ByVal p4 As System.Text.StringBuilder) As Integer
     End Function
 
-    Private Function GetAppDataFolder() As String
-        Dim CSIDL_COMMON_DOCUMENTS As Integer = &H2E
-
-        Return Environment.GetFolderPath(CType(CSIDL_COMMON_DOCUMENTS, Environment.SpecialFolder))
+    Private Function GetCommonDocumentsFolder() As String
+        Return Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)
     End Function
 
     Private Function PopupMenu(ByVal path As String) As Boolean Implements IManagementApplet.PopupMenu
@@ -94,27 +92,25 @@ Public NotInheritable Class ReportViewerApplet
     ''' <summary>
     ''' Reads the collector configuration from the common folder. The aggregator options are stored
     ''' inside it as an XML string, so they are deserialized a second time. On any error a message
-    ''' is shown, fClipPath keeps its previous value and True is still returned.
+    ''' is shown, fConnectionString keeps its previous value and True is still returned.
     ''' </summary>
     Private Function Show(ByVal path As String) As Boolean Implements IManagementApplet.Show
-        Dim clipsPath As String
-        Dim doc As XmlDocument
-        Dim commonformsPath As String
+        Dim commonFolder As String
+        Dim configFile As String
         Try
 
-            doc = New XmlDocument
-            clipsPath = CollectorCommonPath.GetQuataRoCommonFolder()
+            commonFolder = CollectorCommonPath.GetQuataRoCommonFolder()
 
-            commonformsPath = System.IO.Path.Combine(clipsPath, ResourceStrings.GetString(1690998788))
+            configFile = System.IO.Path.Combine(commonFolder, ResourceStrings.GetString(1690998788))
 
             Dim configuration As New FlowCollectorConfig()
-            configuration = SerializeExtensions.Serializer.FromXMLFile(Of FlowCollectorConfig)(configuration, commonformsPath)
+            configuration = SerializeExtensions.Serializer.FromXMLFile(Of FlowCollectorConfig)(configuration, configFile)
 
             Dim ASOptions As New FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration()
             ASOptions = SerializeExtensions.Serializer.FromXML(Of FlowCollector.Aggregator.Standalone.StandaloneAggregatorConfiguration)(ASOptions, configuration.AggregatorSpecialOptions)
             Me.fStorage = ASOptions.Storage
 
-            Me.fClipPath = Me.fStorage.ConnectionString
+            Me.fConnectionString = Me.fStorage.ConnectionString
 
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
@@ -318,7 +314,7 @@ Public NotInheritable Class ReportViewerApplet
             ' Itera el arreglo de los dataSets definidos.
             For Each dataSourceName In dataSources
                 ' Leer los datos del dataSet dado
-                Dim dataTable As DataTable = da.GetQueryData(dataSourceName, reportParameters, Me.fClipPath)
+                Dim dataTable As DataTable = da.GetQueryData(dataSourceName, reportParameters, Me.fConnectionString)
                 If dataTable Is Nothing Then
                     Exit Sub
                 End If

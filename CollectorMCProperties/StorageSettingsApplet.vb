@@ -150,11 +150,11 @@ Public NotInheritable Class StorageSettingsApplet
     ''' <param name="lv">Listview to filter</param>
     ''' <param name="find">Filter pattern</param>
     Private Sub ApplyFilter(lv As ObjectListView, find As String)
-        ReplaceInWildcardMatcher(lv, find, StringComparison.CurrentCultureIgnoreCase)
+        InstallTextFilter(lv, find, StringComparison.CurrentCultureIgnoreCase)
     End Sub
 
 
-    Private Sub ReplaceInWildcardMatcher(ByVal lv As ObjectListView, ByVal pattern As String, ByVal compare As StringComparison)
+    Private Sub InstallTextFilter(ByVal lv As ObjectListView, ByVal pattern As String, ByVal compare As StringComparison)
         ' Create a filter that checks every cell (not just the primary column)
         ' and tell it to highlight matches in any of them
         Dim filter As TextMatchFilter = Nothing
@@ -439,7 +439,7 @@ Public NotInheritable Class StorageSettingsApplet
         PopulateFields()
     End Sub
 
-    Private Sub btnListMyDatabasesRefresh_Click(sender As Object, e As EventArgs)
+    Private Sub btnTest_Click(sender As Object, e As EventArgs)
         Dim msg As String = String.Empty
         'Shows Wait cursor
         Me.Cursor = Cursors.WaitCursor
@@ -456,48 +456,47 @@ Public NotInheritable Class StorageSettingsApplet
 
     Private Sub cbTemplatePreset_SelectedValueChanged(sender As Object, e As EventArgs)
         Dim newList As List(Of TemplateType)
-        Dim newList2 As List(Of TemplateType)
         ' Index 0 means no preset, so subtracting 1 maps combo items 1 to 6 onto cases 0 to 5. For
         ' example, SelectedIndex 4 runs Case 3. Index 0, and the eighth item (index 7), fall to
         ' Case Else and keep the current selection.
         Select Case (cbTemplatePreset.SelectedIndex - 1)
             Case 0
                 newList = New List(Of TemplateType)
-                newList.Add(8)       'sourceIPv4Address
-                newList.Add(12)      'destinationIPv4Address
-                newList.Add(7)       'sourceTransportPort
-                newList.Add(11)      'destinationTransportPort
-                newList.Add(15)      'ipv4NextHopAddress
-                newList.Add(24)
-                newList.Add(23)
-                newList.Add(4)       'protocolIdentifier
-                newList.Add(5)
-                newList.Add(65000)
-                newList.Add(130)
+                newList.Add(TemplateType.IPV4_SRC_ADDR)
+                newList.Add(TemplateType.IPV4_DST_ADDR)
+                newList.Add(TemplateType.L4_SRC_PORT)
+                newList.Add(TemplateType.L4_DST_PORT)
+                newList.Add(TemplateType.IPV4_NEXT_HOP)
+                newList.Add(TemplateType.OUT_PKTS)
+                newList.Add(TemplateType.OUT_BYTES)
+                newList.Add(TemplateType.PROTOCOL)
+                newList.Add(TemplateType.IP_TOS)
+                newList.Add(TemplateType.RECORD_DATE)
+                newList.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
                 templateFields = newList
             Case 1, 2
-                newList2 = New List(Of TemplateType)
-                newList2.Add(8)       'sourceIPv4Address
-                newList2.Add(12)      'destinationIPv4Address
-                newList2.Add(7)       'sourceTransportPort
-                newList2.Add(11)      'destinationTransportPort
-                newList2.Add(15)      'ipv4NextHopAddress
-                newList2.Add(24)
-                newList2.Add(2)
-                newList2.Add(23)
-                newList2.Add(1)
-                newList2.Add(4)       'protocolIdentifier
-                newList2.Add(5)
-                newList2.Add(65000)
-                newList2.Add(130)
-                templateFields = newList2
+                newList = New List(Of TemplateType)
+                newList.Add(TemplateType.IPV4_SRC_ADDR)
+                newList.Add(TemplateType.IPV4_DST_ADDR)
+                newList.Add(TemplateType.L4_SRC_PORT)
+                newList.Add(TemplateType.L4_DST_PORT)
+                newList.Add(TemplateType.IPV4_NEXT_HOP)
+                newList.Add(TemplateType.OUT_PKTS)
+                newList.Add(TemplateType.IN_PKTS)
+                newList.Add(TemplateType.OUT_BYTES)
+                newList.Add(TemplateType.IN_BYTES)
+                newList.Add(TemplateType.PROTOCOL)
+                newList.Add(TemplateType.IP_TOS)
+                newList.Add(TemplateType.RECORD_DATE)
+                newList.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
+                templateFields = newList
             Case 3
                 templateFields = New List(Of TemplateType)
                 ' These are added first so they lead the column order, and the Contains check
                 ' below stops them being added a second time.
-                templateFields.Add(65000)
-                templateFields.Add(130)
-                templateFields.Add(131)
+                templateFields.Add(TemplateType.RECORD_DATE)
+                templateFields.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
+                templateFields.Add(TemplateType.EXPORTER_IPV6_ADDRESS)
                 Dim values As Array = [Enum].GetValues(GetType(TemplateV5Fields))
                 For Each value As Object In values
                     If Not templateFields.Contains(DirectCast(value, TemplateType)) Then
@@ -506,9 +505,9 @@ Public NotInheritable Class StorageSettingsApplet
                 Next
             Case 4
                 templateFields = New List(Of TemplateType)
-                templateFields.Add(65000)
-                templateFields.Add(130)
-                templateFields.Add(131)
+                templateFields.Add(TemplateType.RECORD_DATE)
+                templateFields.Add(TemplateType.EXPORTER_IPV4_ADDRESS)
+                templateFields.Add(TemplateType.EXPORTER_IPV6_ADDRESS)
                 For Each fieldType As TemplateType In [Enum].GetValues(GetType(TemplateType))
                     ' Enum.GetValues returns values sorted by unsigned magnitude, so the first
                     ' value of 128 or more ends every lower one. The values of 128 and above added
@@ -827,9 +826,9 @@ Public NotInheritable Class StorageSettingsApplet
 
     Private Sub btnCsvPathSelect_Click(sender As Object, e As EventArgs)
         ' A save dialog lets the user pick a CSV file that does not exist yet.
-        Using OpenFileDialog1 As New SaveFileDialog
-            If OpenFileDialog1.ShowDialog(Me) = DialogResult.OK Then
-                txtCsvPath.Text = OpenFileDialog1.FileName
+        Using saveDialog As New SaveFileDialog
+            If saveDialog.ShowDialog(Me) = DialogResult.OK Then
+                txtCsvPath.Text = saveDialog.FileName
             End If
         End Using
     End Sub
