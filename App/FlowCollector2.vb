@@ -136,7 +136,7 @@ Public NotInheritable Class FlowCollector2
         Next
 
         _isCollecting = True
-        If GetServiceID() = LocalizedText.GetMessageSeven() Then
+        If GetServiceID() = LocalizedText.GetReplaySwitch() Then
             Call New Thread(Sub() ReplayBinFiles(Environment.GetCommandLineArgs())).Start()
         End If
         Logger.Status(Of String)(StringTable.GetString(1658659390), String.Join(StringTable.GetString(1658659559), startedPorts.ToArray()))
@@ -359,13 +359,13 @@ Public NotInheritable Class FlowCollector2
         Dim format As String = String.Empty
         Select Case GetConfig().CompressionMode
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.None
-                format = LocalizedText.GetMessageOne()
+                format = LocalizedText.GetBinFileNameFormat()
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.Zip
-                format = LocalizedText.GetMessageNine()
+                format = LocalizedText.GetZipFileNameFormat()
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.GZip
-                format = LocalizedText.GetMessageThree()
+                format = LocalizedText.GetGZipFileNameFormat()
             Case Else
-                format = LocalizedText.GetMessageOne()
+                format = LocalizedText.GetBinFileNameFormat()
         End Select
 
         PathHelpers.EnsurePathExists(GetConfig().BinLogPath)
@@ -394,7 +394,7 @@ Public NotInheritable Class FlowCollector2
                 ' first entry.
                 Dim zip As New Ionic.Zip.ZipOutputStream(fileName)
                 zip.CompressionLevel = Ionic.Zlib.CompressionLevel.BestSpeed
-                zip.PutNextEntry(LocalizedText.GetMessageTwo())
+                zip.PutNextEntry(LocalizedText.GetZipEntryName())
                 Return zip
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.GZip
                 ' leaveOpen is False, so closing the gzip stream also closes the file.

@@ -112,7 +112,7 @@ Public NotInheritable Class IpFlowCollectorService
       _BinProcessor = New FlowCollector2(_flowsStorage, _ThreadStop)
       ' For this ID no pipe server is created and _ServingProxy stays Nothing, so OnStart skips
       ' starting it.
-      If SID <> LocalizedText.GetMessageSeven() Then
+      If SID <> LocalizedText.GetReplaySwitch() Then
         _ServingProxy = New NamedPipes.Server()
         ' Any message on the pipe, whatever its text, triggers a full reload of configuration and
         ' processors.
@@ -179,7 +179,7 @@ Public NotInheritable Class IpFlowCollectorService
 
     'Initializing loger 
 
-    configBasePath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetMessageFour())
+    configBasePath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetDataFolderName())
     ' Default level until ConfigureServiceEnvironmentInit reapplies the level from the loaded
     ' configuration.
     Logger.Configure(configBasePath, ServiceID, LogLevels.Default)
@@ -205,7 +205,7 @@ Public NotInheritable Class IpFlowCollectorService
       _FlowAggregator.Start()
       Logger.Status(Messages.LocalizedMessage01())
       Logger.Status(Messages.LocalizedMessage20())
-      If ServiceID <> LocalizedText.GetMessageSeven() Then
+      If ServiceID <> LocalizedText.GetReplaySwitch() Then
         Logger.Status(Messages.LocalizedMessage11(), configuration.LogLevel.ToString())
         Logger.Status(Messages.LocalizedMessage12(), configuration.TextLogPath)
         Logger.Status(Messages.LocalizedMessage10(), configuration.CompressionMode.ToString())

@@ -32,31 +32,31 @@ Friend NotInheritable Class LocalizedText
         resourceCulture = value
     End Sub
 
-    Friend Shared Function GetMessageOne() As String
+    Friend Shared Function GetBinFileNameFormat() As String
         Return GetResourceManager().GetString("FORMAT_ERROR_OPERATIONAL", resourceCulture)
     End Function
 
-    Friend Shared Function GetMessageTwo() As String
+    Friend Shared Function GetZipEntryName() As String
         Return GetResourceManager().GetString("FORMAT_MISSING_TEMPLATE_FIELDS", resourceCulture)
     End Function
 
-    Friend Shared Function GetMessageThree() As String
+    Friend Shared Function GetGZipFileNameFormat() As String
         Return GetResourceManager().GetString("FORMAT_MISSING_TEMPLATES", resourceCulture)
     End Function
 
-    Friend Shared Function GetMessageFour() As String
+    Friend Shared Function GetDataFolderName() As String
         Return GetResourceManager().GetString("FORMAT_MISSING_TEMPLATES_FIELDS", resourceCulture)
     End Function
 
-    Friend Shared Function GetMessageFive() As String
+    Friend Shared Function GetConsoleSwitch() As String
         Return GetResourceManager().GetString("LOCAL_INTERFACES", resourceCulture)
     End Function
 
-    Friend Shared Function GetMessageSix() As String
+    Friend Shared Function GetDefaultServiceID() As String
         Return GetResourceManager().GetString("STORE_ENABLED", resourceCulture)
     End Function
 
-    Friend Shared Function GetMessageSeven() As String
+    Friend Shared Function GetReplaySwitch() As String
         Return GetResourceManager().GetString("TEMPLATE_FIELD_EXISTS", resourceCulture)
     End Function
 
@@ -64,7 +64,7 @@ Friend NotInheritable Class LocalizedText
         Return GetResourceManager().GetString("TEMPLATE_WRITER_SAVED", resourceCulture)
     End Function
 
-    Friend Shared Function GetMessageNine() As String
+    Friend Shared Function GetZipFileNameFormat() As String
         Return GetResourceManager().GetString("MESSAGE_NINE", resourceCulture)
     End Function
 

@@ -10,20 +10,20 @@ Friend Module ServiceLauncher
     ''' <param name="args">The command line arguments.</param>
     ''' <remarks></remarks>
     Friend Sub Run(ByVal args As String())
-        Dim serviceId As String = LocalizedText.GetMessageSix()
+        Dim serviceId As String = LocalizedText.GetDefaultServiceID()
         ' Registered first, so exceptions thrown later on any thread reach the log.
         AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf HandleUnhandledException
 
         ' With no arguments nothing is started and the process exits at once.
         If args.Length > 0 Then
             serviceId = args(0)
-            Dim logPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetMessageFour())
+            Dim logPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetDataFolderName())
             Logger.Configure(logPath, serviceId, LogLevels.Default)
 
             Dim service As IpFlowCollectorService
             ' Console mode needs a second argument; passing only one of these values throws
             ' IndexOutOfRangeException.
-            If serviceId = LocalizedText.GetMessageFive() OrElse serviceId = LocalizedText.GetMessageSeven() Then
+            If serviceId = LocalizedText.GetConsoleSwitch() OrElse serviceId = LocalizedText.GetReplaySwitch() Then
                 'Console mode: the service ID is the second argument
                 serviceId = args(1)
                 service = New IpFlowCollectorService(serviceId)

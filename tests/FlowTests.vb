@@ -216,8 +216,8 @@ Public Class FlowTests
         options.Storage.Fields.AddRange({"IPV4_SRC_ADDR", "IPV4_DST_ADDR", "IN_BYTES"})
         config.AggregatorSpecialOptions = SerializeExtensions.Serializer.ToXML(options)
         config.DatabaseFlushInterval = 1000
-        Dim dataFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetMessageFour())
-        Dim replaySwitch As String = LocalizedText.GetMessageSeven()
+        Dim dataFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetDataFolderName())
+        Dim replaySwitch As String = LocalizedText.GetReplaySwitch()
         SerializeExtensions.Serializer.ToXMLFile(config, Path.Combine(dataFolder, replaySwitch & ".v3.xml"))
         Dim binFile As String = Path.Combine(Directory.CreateDirectory(config.BinLogPath).FullName, "recorded.bin")
         File.WriteAllBytes(binFile, Join(Frame(V5(2)), Frame(V9(1, V9Template)), Frame(V9(1, V9Data)), Frame(V5(1)).Take(60).ToArray()))

@@ -8,7 +8,7 @@ Public Class ServiceTests
     Implements IDisposable
 
     Private ReadOnly _id As String = "svctest" & Guid.NewGuid().ToString("N").Substring(0, 8)
-    Private ReadOnly _dataFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetMessageFour())
+    Private ReadOnly _dataFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetDataFolderName())
 
     Private Shared Function Field(Of T)(target As Object, name As String) As T
         Return CType(target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target), T)
@@ -85,7 +85,7 @@ Public Class ServiceTests
 
     <Fact>
     Public Sub TheConsoleSwitchWithoutAnIdFails()
-        Assert.Throws(Of IndexOutOfRangeException)(Sub() ServiceLauncher.Run({LocalizedText.GetMessageFive()}))
+        Assert.Throws(Of IndexOutOfRangeException)(Sub() ServiceLauncher.Run({LocalizedText.GetConsoleSwitch()}))
     End Sub
 
     <Fact>
