@@ -36,7 +36,7 @@ Public NotInheritable Class IpFlowCollectorService
   ''' The bin processor
   ''' </summary>
   ''' <remarks></remarks>
-  Private _BinProcessor As FlowCollector2
+  Private _BinProcessor As FlowPacketCollector
 
   ''' <summary>
   ''' The flows aggregator
@@ -109,7 +109,7 @@ Public NotInheritable Class IpFlowCollectorService
 
       'Initializing services
       _flowsStorage = New FlowsStorage()
-      _BinProcessor = New FlowCollector2(_flowsStorage, _ThreadStop)
+      _BinProcessor = New FlowPacketCollector(_flowsStorage, _ThreadStop)
       ' For this ID no pipe server is created and _ServingProxy stays Nothing, so OnStart skips
       ' starting it.
       If SID <> LocalizedText.GetReplaySwitch() Then

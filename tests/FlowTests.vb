@@ -89,8 +89,8 @@ Public Class FlowTests
         Return config
     End Function
 
-    Private Shared Function StartCollector(config As FlowCollectorConfig, storage As FlowsStorage) As FlowCollector2
-        Dim collector As New FlowCollector2(storage, New ManualResetEvent(False))
+    Private Shared Function StartCollector(config As FlowCollectorConfig, storage As FlowsStorage) As FlowPacketCollector
+        Dim collector As New FlowPacketCollector(storage, New ManualResetEvent(False))
         collector.SetConfig(config)
         collector._excludedAddresses = New List(Of IPAddress)
         collector.Start()
@@ -130,7 +130,7 @@ Public Class FlowTests
     Public Sub PacketsOnThePortBecomeRecordsAndANewExporterIsAdded()
         Dim config As FlowCollectorConfig = NewConfig(FlowCollectorConfig.CompressionModeEnum.None)
         Dim storage As New FlowsStorage()
-        Dim collector As FlowCollector2 = StartCollector(config, storage)
+        Dim collector As FlowPacketCollector = StartCollector(config, storage)
         Dim added As Integer = 0
         collector.AddSourceAddedHandler(Sub(s, e) added += 1)
 
@@ -266,7 +266,7 @@ Public Class FlowTests
     Public Sub TcpModeSendsALinePerRecordToConnectedClients()
         Dim config As FlowCollectorConfig = NewConfig(FlowCollectorConfig.CompressionModeEnum.None)
         config.AggregateType = FlowCollectorConfig.AggregatorTypeEnum.Tcp
-        Dim collector As FlowCollector2 = StartCollector(config, New FlowsStorage())
+        Dim collector As FlowPacketCollector = StartCollector(config, New FlowsStorage())
         Using client As New TcpClient("127.0.0.1", 10888), reader As New StreamReader(client.GetStream())
             client.ReceiveTimeout = 10000
             Thread.Sleep(500)

@@ -44,7 +44,7 @@ Public Class ServiceTests
         Dim log As String = ReadLog()
         Assert.Contains(Messages.LocalizedMessage23(), log)
         Assert.Contains("License loading failed", log)
-        Assert.False(Field(Of FlowCollector2)(service, "_BinProcessor").IsCollecting())
+        Assert.False(Field(Of FlowPacketCollector)(service, "_BinProcessor").IsCollecting())
         Assert.False(Field(Of IFlowAggregator)(service, "_FlowAggregator").IsRunning())
     End Sub
 
@@ -56,7 +56,7 @@ Public Class ServiceTests
         Invoke(service, "OnContinue")
         Dim first As IFlowAggregator = Field(Of IFlowAggregator)(service, "_FlowAggregator")
         Assert.True(first.IsRunning())
-        Assert.True(Field(Of FlowCollector2)(service, "_BinProcessor").IsCollecting())
+        Assert.True(Field(Of FlowPacketCollector)(service, "_BinProcessor").IsCollecting())
 
         Invoke(service, "OnCustomCommand", 129)
         Dim second As IFlowAggregator = Field(Of IFlowAggregator)(service, "_FlowAggregator")
@@ -79,7 +79,7 @@ Public Class ServiceTests
 
         Invoke(service, "OnPause")
         Assert.False(third.IsRunning())
-        Assert.False(Field(Of FlowCollector2)(service, "_BinProcessor").IsCollecting())
+        Assert.False(Field(Of FlowPacketCollector)(service, "_BinProcessor").IsCollecting())
         pipe.Stop()
     End Sub
 

@@ -13,7 +13,7 @@ Imports QuataRo.Shared.Components2
 ''' Receives flow packets, writes them to binary log files and passes parsed records to the storage
 ''' </summary>
 ''' <remarks></remarks>
-Public NotInheritable Class FlowCollector2
+Public NotInheritable Class FlowPacketCollector
 
     Private _listeners As List(Of FlowListener)
     Private _broadcaster As TcpBroadcaster
