@@ -51,10 +51,10 @@ Public NotInheritable Class IpFlowCollectorService
   Private _MemorySizeTimer As System.Timers.Timer
 
   ''' <summary>
-  ''' The serving proxy
+  ''' The named pipe server
   ''' </summary>
   ''' <remarks></remarks>
-  Private _ServingProxy As NamedPipes.Server
+  Private _PipeServer As NamedPipes.Server
 
   ''' <summary>
   ''' Configuration base path
@@ -110,20 +110,20 @@ Public NotInheritable Class IpFlowCollectorService
       'Initializing services
       _flowsStorage = New FlowsStorage()
       _BinProcessor = New FlowPacketCollector(_flowsStorage, _ThreadStop)
-      ' For this ID no pipe server is created and _ServingProxy stays Nothing, so OnStart skips
+      ' For this ID no pipe server is created and _PipeServer stays Nothing, so OnStart skips
       ' starting it.
       If SID <> LocalizedText.GetReplaySwitch() Then
-        _ServingProxy = New NamedPipes.Server()
+        _PipeServer = New NamedPipes.Server()
         ' Any message on the pipe, whatever its text, triggers a full reload of configuration and
         ' processors.
-        AddHandler _ServingProxy.MessageReceived, _
+        AddHandler _PipeServer.MessageReceived, _
         Sub(ByVal c As NamedPipes.Server.Client, ByVal m As String)
           RestartProcessors()
           Logger.Status("Processing done, at least one hour of history is uploaded.")
         End Sub
 
         ' Same text as the service name, so each service ID listens on its own pipe.
-        _ServingProxy.PipeName = Messages.LocalizedMessage18() & SID
+        _PipeServer.PipeName = Messages.LocalizedMessage18() & SID
       End If
     Catch generalEx As Exception
       ' Construction errors are only logged; the instance is still returned and may have fields
@@ -187,8 +187,8 @@ Public NotInheritable Class IpFlowCollectorService
 
     Try
       'Loading Configuration
-      If _ServingProxy IsNot Nothing Then
-        _ServingProxy.Start()
+      If _PipeServer IsNot Nothing Then
+        _PipeServer.Start()
         Logger.Status(Messages.LocalizedMessage13())
       End If
 
@@ -253,7 +253,7 @@ Public NotInheritable Class IpFlowCollectorService
       ' Pipe errors, including when no pipe server exists, are ignored so the rest of shutdown
       ' still runs.
       Try
-        _ServingProxy.Stop()
+        _PipeServer.Stop()
       Catch
       End Try
 

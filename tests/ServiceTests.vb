@@ -64,7 +64,7 @@ Public Class ServiceTests
         Assert.False(first.IsRunning())
         Assert.True(second.IsRunning())
 
-        Dim pipe As NamedPipes.Server = Field(Of NamedPipes.Server)(service, "_ServingProxy")
+        Dim pipe As NamedPipes.Server = Field(Of NamedPipes.Server)(service, "_PipeServer")
         pipe.Start()
         NamedPipes.Server.Send(Messages.LocalizedMessage18() & _id, "129")
         Dim waited As Integer = 0
