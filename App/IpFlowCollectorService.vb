@@ -335,7 +335,7 @@ Public NotInheritable Class IpFlowCollectorService
       Dim firstRestart As Boolean = True
       flag = firstRestart
       ' Applies the reloaded configuration and address list before the bin processor restarts.
-      LoadServiceConfigurationFromDb()
+      ConfigureBinProcessor()
       If flag Then
         Logger.Status(Messages.LocalizedMessage04())
         _BinProcessor.Stop()
@@ -454,7 +454,7 @@ Public NotInheritable Class IpFlowCollectorService
 
     ' The bin processor is configured before the aggregator is created from the same
     ' configuration.
-    LoadServiceConfigurationFromDb()
+    ConfigureBinProcessor()
     CreateFlowAggregator()
 
   End Sub
@@ -464,7 +464,7 @@ Public NotInheritable Class IpFlowCollectorService
   ''' Configures the processors with global configuration elements
   ''' </summary>
   ''' <remarks></remarks>
-  Private Sub LoadServiceConfigurationFromDb()
+  Private Sub ConfigureBinProcessor()
     ' A missing storage path aborts start, resume or reload.
     If Not PathHelpers.EnsurePathExists(configuration.BinLogPath) Then
       Throw New Exception(String.Format("Storage path does not exist: {0}", configuration.BinLogPath))
