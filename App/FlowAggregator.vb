@@ -47,7 +47,7 @@ Friend NotInheritable Class FlowAggregator
 
     End Sub
 
-    Private Property aagr_storage() As StorageBase
+    Private Property TargetStorage() As StorageBase
         Get
             Return Me.m_storage
         End Get
@@ -62,7 +62,7 @@ Friend NotInheritable Class FlowAggregator
     ''' </summary>
     Public Overrides Function Start() As Boolean
 
-        aagr_storage = StorageFactory.GetStorage(standaloneConfiguration.Storage)
+        TargetStorage = StorageFactory.GetStorage(standaloneConfiguration.Storage)
         connectToStorage()
 
         _isRunning = True
@@ -88,13 +88,13 @@ Friend NotInheritable Class FlowAggregator
 
 
         Try
-            aagr_storage.Connect()
+            TargetStorage.Connect()
 
         Catch ex As Exception
             Logger.Error("Error connecting to the storage, Start() is going to return an error:", ex.Message)
             Me._connectTimer = New System.Threading.Timer(New TimerCallback(Sub(ByVal obj As Object)
                                                                                 Try
-                                                                                    aagr_storage.Connect()
+                                                                                    TargetStorage.Connect()
 
                                                                                     Logger.Status("Storage connected")
 
@@ -249,11 +249,11 @@ Friend NotInheritable Class FlowAggregator
                     Sub(obj)
                         Dim records As Dictionary(Of FlowKey, FlowRecord) = CType(obj, Dictionary(Of FlowKey, FlowRecord))
 
-                        If Not aagr_storage Is Nothing Then
-                            If aagr_storage.State = ConnectionState.Open Then
+                        If Not TargetStorage Is Nothing Then
+                            If TargetStorage.State = ConnectionState.Open Then
                                 Try
-                                    aagr_storage.AppendRecords(New List(Of FlowRecord)(records.Values))
-                                    aagr_storage.WriteBuffer()
+                                    TargetStorage.AppendRecords(New List(Of FlowRecord)(records.Values))
+                                    TargetStorage.WriteBuffer()
                                 Catch ex As Exception
                                     Logger.Exception(ex)
                                 End Try
@@ -264,7 +264,7 @@ Friend NotInheritable Class FlowAggregator
 
                         End If
 
-                        If (Not aagr_storage Is Nothing) AndAlso (Me._connectTimer Is Nothing) Then connectToStorage()
+                        If (Not TargetStorage Is Nothing) AndAlso (Me._connectTimer Is Nothing) Then connectToStorage()
 
                     End Sub))
 
