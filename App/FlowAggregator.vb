@@ -27,7 +27,7 @@ Friend NotInheritable Class FlowAggregator
     Private flowsLock As New Object
     Private _isRunning As Boolean
     Private keyList As List(Of TemplateType)
-    Private timerpass As System.Threading.Timer
+    Private flushTimer As System.Threading.Timer
     Private _connectTimer As System.Threading.Timer
 
     Private _configuration As IPCollector.FlowCollectorConfig
@@ -71,10 +71,10 @@ Friend NotInheritable Class FlowAggregator
 
         ' One-shot timer rearmed at the end of each callback while running, so flush callbacks
         ' never overlap and none is rearmed after Stop.
-        timerpass = New System.Threading.Timer(New TimerCallback(Sub(ByVal obj As Object)
+        flushTimer = New System.Threading.Timer(New TimerCallback(Sub(ByVal obj As Object)
                                                                      Logger.Debug("flush cache")
                                                                      FlushBuffer()
-                                                                     If _isRunning Then timerpass.Change(Configuration.DatabaseFlushInterval, System.Threading.Timeout.Infinite)
+                                                                     If _isRunning Then flushTimer.Change(Configuration.DatabaseFlushInterval, System.Threading.Timeout.Infinite)
                                                                  End Sub), Nothing, Configuration.DatabaseFlushInterval, System.Threading.Timeout.Infinite)
 
         Return True
@@ -122,8 +122,8 @@ Friend NotInheritable Class FlowAggregator
     ''' </summary>
     Public Overrides Function [Stop]() As Boolean
         _isRunning = False
-        If Me.timerpass IsNot Nothing Then
-            timerpass.Change(Timeout.Infinite, Timeout.Infinite)
+        If Me.flushTimer IsNot Nothing Then
+            flushTimer.Change(Timeout.Infinite, Timeout.Infinite)
         End If
 
 
@@ -284,7 +284,7 @@ Friend NotInheritable Class FlowAggregator
     Public Sub Dispose() Implements IDisposable.Dispose
         If _isRunning Then Me.Stop()
 
-        If timerpass IsNot Nothing Then timerpass.Dispose()
+        If flushTimer IsNot Nothing Then flushTimer.Dispose()
         If _connectTimer IsNot Nothing Then _connectTimer.Dispose() : _connectTimer = Nothing
 
     End Sub
