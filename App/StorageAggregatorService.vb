@@ -103,15 +103,14 @@ Public NotInheritable Class FlowRecordWriter
     End Sub
 
     ''' <summary>
-    ''' The limit is stored in receive_max_interval_. A value of -1 turns off the interface-limit
-    ''' checks in WriteFlowRecord.
+    ''' A value of -1 turns off the interface-limit checks in WriteFlowRecord.
     ''' </summary>
     Public Function GetMaxCacheSize() As Integer
-        Return Me.receive_max_interval_
+        Return Me.max_cache_size_
     End Function
 
     Public Sub SetMaxCacheSize(ByVal value As Integer)
-        Me.receive_max_interval_ = value
+        Me.max_cache_size_ = value
     End Sub
 
     Public Function GetFlushInterval() As Integer
@@ -479,6 +478,6 @@ Public NotInheritable Class FlowRecordWriter
     Private exporters_ As Dictionary(Of UInt32, Integer) = New Dictionary(Of UInteger, Integer)
     Private interfaces_ As Dictionary(Of ExporterInterfaceKey, Boolean) = New Dictionary(Of ExporterInterfaceKey, Boolean)
     Private send_max_buffersize_ As Integer
-    Private receive_max_interval_ As Integer
+    Private max_cache_size_ As Integer
     Private send_max_interval_ As Integer
 End Class
