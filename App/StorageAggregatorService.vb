@@ -198,15 +198,15 @@ Public NotInheritable Class FlowRecordWriter
                                                                                 End Try
                                                                             End Sub), Nothing, 0, 3600000)
 
-        Me.receive_timer_elapsed_ = New System.Timers.Timer(Me.GetFlushInterval())
+        Me.flush_timer_ = New System.Timers.Timer(Me.GetFlushInterval())
 
         ' Elapsed is raised on thread-pool threads, so FlushData can run at the same time as
         ' WriteFlowRecord.
-        AddHandler Me.receive_timer_elapsed_.Elapsed, Sub(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
+        AddHandler Me.flush_timer_.Elapsed, Sub(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
                                                           Me.FlushData()
                                                       End Sub
 
-        Me.receive_timer_elapsed_.Start()
+        Me.flush_timer_.Start()
 
     End Sub
 
@@ -469,7 +469,7 @@ Public NotInheritable Class FlowRecordWriter
     Private table_lock_ As New Object
 #Region "Timer"
     Private receive_timer_ As Threading.Timer
-    Private receive_timer_elapsed_ As System.Timers.Timer
+    Private flush_timer_ As System.Timers.Timer
 #End Region
 
     ''' <summary>
