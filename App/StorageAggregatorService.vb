@@ -84,7 +84,7 @@ Public NotInheritable Class FlowRecordWriter
         Me.connection_string_ = connection_string
 
         ' Defaults flush at 200 buffered rows or every 20000 ms, whichever comes first. A cache
-        ' size of Integer.MaxValue means the interface limit in InterfaceExists is never reached.
+        ' size of Integer.MaxValue means the interface limit in IsOverInterfaceLimit is never reached.
         Me.SetBatchSize(200)
         Me.SetMaxCacheSize(Integer.MaxValue)
         Me.SetFlushInterval(20000)
@@ -263,10 +263,10 @@ Public NotInheritable Class FlowRecordWriter
                     End If
                     row(11) = delta
 
-                    ' InterfaceExists returns True only for an uncached interface once the cache
+                    ' IsOverInterfaceLimit returns True only for an uncached interface once the cache
                     ' holds more entries than the limit. Interfaces already cached always pass.
                     If Not Me.GetMaxCacheSize() = -1 Then
-                        If Me.InterfaceExists(fr.InputInterfaceID, exporter_id) Then
+                        If Me.IsOverInterfaceLimit(fr.InputInterfaceID, exporter_id) Then
                             Return
                         End If
                     End If
@@ -277,7 +277,7 @@ Public NotInheritable Class FlowRecordWriter
                     Me.StoreInterface(fr.InputInterfaceID, exporter_id)
 
                     If Not Me.GetMaxCacheSize() = -1 Then
-                        If Me.InterfaceExists(fr.OutputInterfaceID, exporter_id) Then
+                        If Me.IsOverInterfaceLimit(fr.OutputInterfaceID, exporter_id) Then
                             Return
                         End If
                     End If
@@ -429,11 +429,11 @@ Public NotInheritable Class FlowRecordWriter
     End Sub
 
     ''' <summary>
-    ''' Despite the name, this returns True only when the pair is not cached and the cache is over
+    ''' Returns True only when the pair is not cached and the cache is over
     ''' the limit. For example, with a limit of 100 and 101 cached entries, new interfaces are
     ''' rejected and known ones are accepted.
     ''' </summary>
-    Private Function InterfaceExists(ByVal id As Integer, ByVal exporter_address As UInt32) As Boolean
+    Private Function IsOverInterfaceLimit(ByVal id As Integer, ByVal exporter_address As UInt32) As Boolean
         Dim interface_key As ExporterInterfaceKey = New ExporterInterfaceKey With {._exporterAddress = exporter_address, ._interfaceId = id}
 
         Return Not Me.interfaces_.ContainsKey(interface_key) AndAlso Me.interfaces_.Count > Me.GetMaxCacheSize()
