@@ -14,11 +14,11 @@ Public NotInheritable Class RateTable
 
     End Sub
 
-    Public Function GetVersion() As Integer
+    Public Function GetActualFrequency() As Integer
         Return Me.pr_actualFreq
     End Function
 
-    Public Sub SetVersion(ByVal f As Integer)
+    Public Sub SetActualFrequency(ByVal f As Integer)
         Me.pr_actualFreq = f
     End Sub
 
