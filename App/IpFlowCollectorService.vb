@@ -175,7 +175,6 @@ Public NotInheritable Class IpFlowCollectorService
   ''' <remarks></remarks>
   Protected Overrides Sub OnStart(ByVal args() As String)
     'Stopping the service if a fatal error occurs without escalating exceptions
-    Dim firstException As Exception
 
     'Initializing loger 
 
@@ -225,8 +224,7 @@ Public NotInheritable Class IpFlowCollectorService
         End If
       End If
     Catch serviceStartException As Exception
-      firstException = serviceStartException
-      Logger.Exception("Failed to start FlowCollector (V3). Unloading the service", firstException)
+      Logger.Exception("Failed to start FlowCollector (V3). Unloading the service", serviceStartException)
       ' Start failures stop the service instead of rethrowing, so the service manager sees a stop
       ' rather than a crash.
       Me.Stop()
@@ -238,8 +236,6 @@ Public NotInheritable Class IpFlowCollectorService
   ''' </summary>
   ''' <remarks></remarks>
   Protected Overrides Sub OnStop()
-    Dim firstException As Exception
-
     Try
       Logger.Info(Messages.LocalizedMessage26())
       ' Bin processor stops first, then the aggregator, then the pipe; _ThreadStop is closed only
@@ -261,8 +257,7 @@ Public NotInheritable Class IpFlowCollectorService
         _ThreadStop.Close()
       End If
     Catch serviceStopException As Exception
-      firstException = serviceStopException
-      Logger.Exception("Unable to stop FlowCollector Service", firstException)
+      Logger.Exception("Unable to stop FlowCollector Service", serviceStopException)
     End Try
 
     Logger.Status(Messages.LocalizedMessage22())
@@ -292,8 +287,6 @@ Public NotInheritable Class IpFlowCollectorService
   ''' </summary>
   ''' <remarks></remarks>
   Protected Overrides Sub OnContinue()
-    Dim firstException As Exception
-
     Try
       ' Resume reloads configuration from disk, so changes made while paused take effect.
       LoadServiceConfiguration()
@@ -303,8 +296,7 @@ Public NotInheritable Class IpFlowCollectorService
       _FlowAggregator.Start()
       Logger.Status(Messages.LocalizedMessage21())
     Catch serviceStartException As Exception
-      firstException = serviceStartException
-      Logger.Exception(Messages.LocalizedMessage17(), firstException)
+      Logger.Exception(Messages.LocalizedMessage17(), serviceStartException)
     End Try
   End Sub
 
@@ -324,7 +316,6 @@ Public NotInheritable Class IpFlowCollectorService
 #Region " Configuration "
 
   Private Sub RestartProcessors()
-    Dim exError As Exception
     Dim flag As Boolean = False
     Try
       Logger.Status(Messages.LocalizedMessage16())
@@ -348,8 +339,7 @@ Public NotInheritable Class IpFlowCollectorService
       _FlowAggregator.Start()
       Logger.Status(Messages.LocalizedMessage15())
     Catch ex As Exception
-      exError = ex
-      Logger.Exception("Restarting Processing has failed", exError)
+      Logger.Exception("Restarting Processing has failed", ex)
     End Try
   End Sub
 
@@ -359,8 +349,6 @@ Public NotInheritable Class IpFlowCollectorService
   ''' </summary>
   ''' <remarks></remarks>
   Private Sub SaveServiceConfiguration()
-    Dim exError As Exception
-
     ' A missing folder throws to the caller; only the file write below is guarded.
     If Not PathHelpers.EnsurePathExists(configBasePath) Then Throw New Exception("Configuration path does not exist")
 
@@ -372,8 +360,7 @@ Public NotInheritable Class IpFlowCollectorService
       ' processor event that calls this.
       SerializeExtensions.Serializer.ToXMLFile(Of IPCollector.FlowCollectorConfig)(configuration, configurationFile)
     Catch ex As Exception
-      exError = ex
-      Logger.Error(String.Format("Unable to save configuration file: {0}", exError.Message))
+      Logger.Error(String.Format("Unable to save configuration file: {0}", ex.Message))
     End Try
   End Sub
 
