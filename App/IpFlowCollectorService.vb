@@ -322,9 +322,8 @@ Public NotInheritable Class IpFlowCollectorService
       ' Reload from disk first so the new values reach the bin processor below.
       LoadServiceConfiguration()
 
-      ' firstRestart is always True, so every reload restarts the bin processor.
-      Dim firstRestart As Boolean = True
-      flag = firstRestart
+      ' flag is always True, so every reload restarts the bin processor.
+      flag = True
       ' Applies the reloaded configuration and address list before the bin processor restarts.
       ConfigureBinProcessor()
       If flag Then
@@ -464,18 +463,16 @@ Public NotInheritable Class IpFlowCollectorService
 
     'Configure the IP Addresses and the isActive flags
     _BinProcessor._excludedAddresses = New List(Of IPAddress)
-    Dim ipFromStringUnboxing As IPCollector.FlowSource
 
     ' Only active sources with a parseable address are added; an unparseable one is logged and
     ' skipped, and the rest still load.
     For Each sourceItem As IPCollector.FlowSource In Me.configuration.FlowSources
-      ipFromStringUnboxing = sourceItem
       Try
-        If ipFromStringUnboxing.IsActive Then
-          _BinProcessor._excludedAddresses.Add(IPAddress.Parse(ipFromStringUnboxing.Address))
+        If sourceItem.IsActive Then
+          _BinProcessor._excludedAddresses.Add(IPAddress.Parse(sourceItem.Address))
         End If
       Catch ipaddEx As Exception
-        Logger.Error(String.Format("Error initializing one of the AggregateKeyField {0}, Exception message: {1}", ipFromStringUnboxing.Address, ipaddEx.Message))
+        Logger.Error(String.Format("Error initializing one of the AggregateKeyField {0}, Exception message: {1}", sourceItem.Address, ipaddEx.Message))
       End Try
 
     Next
