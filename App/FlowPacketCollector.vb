@@ -385,8 +385,7 @@ Public NotInheritable Class FlowPacketCollector
         fileName = CreateBinFileName()
         _binFileSize = 0
 
-        Dim mode As IPCollector.FlowCollectorConfig.CompressionModeEnum = GetConfig().CompressionMode
-        Select Case mode
+        Select Case GetConfig().CompressionMode
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.None
                 Return New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read)
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.Zip
@@ -398,16 +397,14 @@ Public NotInheritable Class FlowPacketCollector
                 Return zip
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.GZip
                 ' leaveOpen is False, so closing the gzip stream also closes the file.
-                Dim gzip As New Ionic.Zlib.GZipStream(New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read), Ionic.Zlib.CompressionMode.Compress, False)
-                Return gzip
+                Return New Ionic.Zlib.GZipStream(New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read), Ionic.Zlib.CompressionMode.Compress, False)
         End Select
 
         Return New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read)
     End Function
 
     Private Function OpenBinStreamForRead(fileName As String) As Stream
-        Dim mode As IPCollector.FlowCollectorConfig.CompressionModeEnum = GetConfig().CompressionMode
-        Select Case mode
+        Select Case GetConfig().CompressionMode
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.None
                 Return New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Read, FileShare.Read)
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.Zip

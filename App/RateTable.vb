@@ -86,7 +86,6 @@ Public NotInheritable Class RateTable
             End If
 
         Catch ex As Exception
-            Dim msg As String = ex.Message
 
         End Try
 

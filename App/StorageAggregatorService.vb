@@ -222,8 +222,7 @@ Public NotInheritable Class FlowRecordWriter
 
                     ' An exporter is keyed by its IPv4 address as an unsigned 32-bit value, and
                     ' exporters_ maps that key to the database id.
-                    Dim uintExporterIPAddress As UInt32 = AddressHelpers.AddressToUInt(fr.FlowExporter.Address)
-                    Dim exporter_id As UInteger = uintExporterIPAddress
+                    Dim exporter_id As UInteger = AddressHelpers.AddressToUInt(fr.FlowExporter.Address)
                     Dim exporter_db_id As Integer = -1
 
                     If Not Me.exporters_.TryGetValue(exporter_id, exporter_db_id) Then
