@@ -79,11 +79,9 @@ Public NotInheritable Class FlowRecordLoader
         As List(Of FlowSlice)
         'container for samples
         Dim listOfSamples As List(Of SampleRecord) = Nothing
-        Dim currentSample As SampleRecord
 
         Dim mergedSamples As New SortedList(Of UInt64, Double)
         Dim newSamplesCollection As New SortedList(Of UInt64, Double)
-        Dim fractionList As New SortedList(Of UInt64, Double)
 
         'ultimately the result of this function is to build the slices collection for the period
         Dim _result As New List(Of FlowSlice)
@@ -91,8 +89,7 @@ Public NotInheritable Class FlowRecordLoader
         'First we need to get the collection of samples for a given time interval
         If _SamplingIntervals.TryGetValue(samplingInterval, listOfSamples) Then
 
-            For Each sample In listOfSamples
-                currentSample = sample
+            For Each currentSample As SampleRecord In listOfSamples
 
                 ' For duplicate codes the first sample wins and later ones are skipped.
                 If mergedSamples.ContainsKey(currentSample.GetCode()) Then
