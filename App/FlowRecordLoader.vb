@@ -115,7 +115,7 @@ Public NotInheritable Class FlowRecordLoader
                 For curSample = 0 To newSamplesCollection.Count - 1
                     ' Keys ascend and startTime only advances to the previous key, so this
                     ' subtraction never underflows.
-                    Dim fractionOfSample As UInt64 = newSamplesCollection.Keys(curSample) - CType(startTime, UInt64)
+                    Dim fractionOfSample As UInt64 = newSamplesCollection.Keys(curSample) - startTime
 
                     ' A gap equal to the remaining duration takes this branch, leaves duration at
                     ' 0 and adds no rest slice.
