@@ -36,7 +36,7 @@ Public NotInheritable Class IpFlowCollectorService
   ''' The bin processor
   ''' </summary>
   ''' <remarks></remarks>
-  Private _BinProcessor As FlowCollector2
+  Private _BinProcessor As FlowPacketCollector
 
   ''' <summary>
   ''' The flows aggregator
@@ -51,10 +51,10 @@ Public NotInheritable Class IpFlowCollectorService
   Private _MemorySizeTimer As System.Timers.Timer
 
   ''' <summary>
-  ''' The serving proxy
+  ''' The named pipe server
   ''' </summary>
   ''' <remarks></remarks>
-  Private _ServingProxy As NamedPipes.Server
+  Private _PipeServer As NamedPipes.Server
 
   ''' <summary>
   ''' Configuration base path
@@ -109,21 +109,21 @@ Public NotInheritable Class IpFlowCollectorService
 
       'Initializing services
       _flowsStorage = New FlowsStorage()
-      _BinProcessor = New FlowCollector2(_flowsStorage, _ThreadStop)
-      ' For this ID no pipe server is created and _ServingProxy stays Nothing, so OnStart skips
+      _BinProcessor = New FlowPacketCollector(_flowsStorage, _ThreadStop)
+      ' For this ID no pipe server is created and _PipeServer stays Nothing, so OnStart skips
       ' starting it.
-      If SID <> LocalizedText.GetMessageSeven() Then
-        _ServingProxy = New NamedPipes.Server()
+      If SID <> LocalizedText.GetReplaySwitch() Then
+        _PipeServer = New NamedPipes.Server()
         ' Any message on the pipe, whatever its text, triggers a full reload of configuration and
         ' processors.
-        AddHandler _ServingProxy.MessageReceived, _
+        AddHandler _PipeServer.MessageReceived, _
         Sub(ByVal c As NamedPipes.Server.Client, ByVal m As String)
           RestartProcessors()
           Logger.Status("Processing done, at least one hour of history is uploaded.")
         End Sub
 
         ' Same text as the service name, so each service ID listens on its own pipe.
-        _ServingProxy.PipeName = Messages.LocalizedMessage18() & SID
+        _PipeServer.PipeName = Messages.LocalizedMessage18() & SID
       End If
     Catch generalEx As Exception
       ' Construction errors are only logged; the instance is still returned and may have fields
@@ -175,11 +175,10 @@ Public NotInheritable Class IpFlowCollectorService
   ''' <remarks></remarks>
   Protected Overrides Sub OnStart(ByVal args() As String)
     'Stopping the service if a fatal error occurs without escalating exceptions
-    Dim firstException As Exception
 
     'Initializing loger 
 
-    configBasePath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetMessageFour())
+    configBasePath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetDataFolderName())
     ' Default level until ConfigureServiceEnvironmentInit reapplies the level from the loaded
     ' configuration.
     Logger.Configure(configBasePath, ServiceID, LogLevels.Default)
@@ -187,8 +186,8 @@ Public NotInheritable Class IpFlowCollectorService
 
     Try
       'Loading Configuration
-      If _ServingProxy IsNot Nothing Then
-        _ServingProxy.Start()
+      If _PipeServer IsNot Nothing Then
+        _PipeServer.Start()
         Logger.Status(Messages.LocalizedMessage13())
       End If
 
@@ -205,7 +204,7 @@ Public NotInheritable Class IpFlowCollectorService
       _FlowAggregator.Start()
       Logger.Status(Messages.LocalizedMessage01())
       Logger.Status(Messages.LocalizedMessage20())
-      If ServiceID <> LocalizedText.GetMessageSeven() Then
+      If ServiceID <> LocalizedText.GetReplaySwitch() Then
         Logger.Status(Messages.LocalizedMessage11(), configuration.LogLevel.ToString())
         Logger.Status(Messages.LocalizedMessage12(), configuration.TextLogPath)
         Logger.Status(Messages.LocalizedMessage10(), configuration.CompressionMode.ToString())
@@ -225,8 +224,7 @@ Public NotInheritable Class IpFlowCollectorService
         End If
       End If
     Catch serviceStartException As Exception
-      firstException = serviceStartException
-      Logger.Exception("Failed to start FlowCollector (V3). Unloading the service", firstException)
+      Logger.Exception("Failed to start FlowCollector (V3). Unloading the service", serviceStartException)
       ' Start failures stop the service instead of rethrowing, so the service manager sees a stop
       ' rather than a crash.
       Me.Stop()
@@ -238,8 +236,6 @@ Public NotInheritable Class IpFlowCollectorService
   ''' </summary>
   ''' <remarks></remarks>
   Protected Overrides Sub OnStop()
-    Dim firstException As Exception
-
     Try
       Logger.Info(Messages.LocalizedMessage26())
       ' Bin processor stops first, then the aggregator, then the pipe; _ThreadStop is closed only
@@ -253,7 +249,7 @@ Public NotInheritable Class IpFlowCollectorService
       ' Pipe errors, including when no pipe server exists, are ignored so the rest of shutdown
       ' still runs.
       Try
-        _ServingProxy.Stop()
+        _PipeServer.Stop()
       Catch
       End Try
 
@@ -261,8 +257,7 @@ Public NotInheritable Class IpFlowCollectorService
         _ThreadStop.Close()
       End If
     Catch serviceStopException As Exception
-      firstException = serviceStopException
-      Logger.Exception("Unable to stop FlowCollector Service", firstException)
+      Logger.Exception("Unable to stop FlowCollector Service", serviceStopException)
     End Try
 
     Logger.Status(Messages.LocalizedMessage22())
@@ -292,8 +287,6 @@ Public NotInheritable Class IpFlowCollectorService
   ''' </summary>
   ''' <remarks></remarks>
   Protected Overrides Sub OnContinue()
-    Dim firstException As Exception
-
     Try
       ' Resume reloads configuration from disk, so changes made while paused take effect.
       LoadServiceConfiguration()
@@ -303,8 +296,7 @@ Public NotInheritable Class IpFlowCollectorService
       _FlowAggregator.Start()
       Logger.Status(Messages.LocalizedMessage21())
     Catch serviceStartException As Exception
-      firstException = serviceStartException
-      Logger.Exception(Messages.LocalizedMessage17(), firstException)
+      Logger.Exception(Messages.LocalizedMessage17(), serviceStartException)
     End Try
   End Sub
 
@@ -324,18 +316,16 @@ Public NotInheritable Class IpFlowCollectorService
 #Region " Configuration "
 
   Private Sub RestartProcessors()
-    Dim exError As Exception
     Dim flag As Boolean = False
     Try
       Logger.Status(Messages.LocalizedMessage16())
       ' Reload from disk first so the new values reach the bin processor below.
       LoadServiceConfiguration()
 
-      ' firstRestart is always True, so every reload restarts the bin processor.
-      Dim firstRestart As Boolean = True
-      flag = firstRestart
+      ' flag is always True, so every reload restarts the bin processor.
+      flag = True
       ' Applies the reloaded configuration and address list before the bin processor restarts.
-      LoadServiceConfigurationFromDb()
+      ConfigureBinProcessor()
       If flag Then
         Logger.Status(Messages.LocalizedMessage04())
         _BinProcessor.Stop()
@@ -348,8 +338,7 @@ Public NotInheritable Class IpFlowCollectorService
       _FlowAggregator.Start()
       Logger.Status(Messages.LocalizedMessage15())
     Catch ex As Exception
-      exError = ex
-      Logger.Exception("Restarting Processing has failed", exError)
+      Logger.Exception("Restarting Processing has failed", ex)
     End Try
   End Sub
 
@@ -359,8 +348,6 @@ Public NotInheritable Class IpFlowCollectorService
   ''' </summary>
   ''' <remarks></remarks>
   Private Sub SaveServiceConfiguration()
-    Dim exError As Exception
-
     ' A missing folder throws to the caller; only the file write below is guarded.
     If Not PathHelpers.EnsurePathExists(configBasePath) Then Throw New Exception("Configuration path does not exist")
 
@@ -372,8 +359,7 @@ Public NotInheritable Class IpFlowCollectorService
       ' processor event that calls this.
       SerializeExtensions.Serializer.ToXMLFile(Of IPCollector.FlowCollectorConfig)(configuration, configurationFile)
     Catch ex As Exception
-      exError = ex
-      Logger.Error(String.Format("Unable to save configuration file: {0}", exError.Message))
+      Logger.Error(String.Format("Unable to save configuration file: {0}", ex.Message))
     End Try
   End Sub
 
@@ -454,7 +440,7 @@ Public NotInheritable Class IpFlowCollectorService
 
     ' The bin processor is configured before the aggregator is created from the same
     ' configuration.
-    LoadServiceConfigurationFromDb()
+    ConfigureBinProcessor()
     CreateFlowAggregator()
 
   End Sub
@@ -464,7 +450,7 @@ Public NotInheritable Class IpFlowCollectorService
   ''' Configures the processors with global configuration elements
   ''' </summary>
   ''' <remarks></remarks>
-  Private Sub LoadServiceConfigurationFromDb()
+  Private Sub ConfigureBinProcessor()
     ' A missing storage path aborts start, resume or reload.
     If Not PathHelpers.EnsurePathExists(configuration.BinLogPath) Then
       Throw New Exception(String.Format("Storage path does not exist: {0}", configuration.BinLogPath))
@@ -477,18 +463,16 @@ Public NotInheritable Class IpFlowCollectorService
 
     'Configure the IP Addresses and the isActive flags
     _BinProcessor._excludedAddresses = New List(Of IPAddress)
-    Dim ipFromStringUnboxing As IPCollector.FlowSource
 
     ' Only active sources with a parseable address are added; an unparseable one is logged and
     ' skipped, and the rest still load.
     For Each sourceItem As IPCollector.FlowSource In Me.configuration.FlowSources
-      ipFromStringUnboxing = sourceItem
       Try
-        If ipFromStringUnboxing.IsActive Then
-          _BinProcessor._excludedAddresses.Add(IPAddress.Parse(ipFromStringUnboxing.Address))
+        If sourceItem.IsActive Then
+          _BinProcessor._excludedAddresses.Add(IPAddress.Parse(sourceItem.Address))
         End If
       Catch ipaddEx As Exception
-        Logger.Error(String.Format("Error initializing one of the AggregateKeyField {0}, Exception message: {1}", ipFromStringUnboxing.Address, ipaddEx.Message))
+        Logger.Error(String.Format("Error initializing one of the AggregateKeyField {0}, Exception message: {1}", sourceItem.Address, ipaddEx.Message))
       End Try
 
     Next

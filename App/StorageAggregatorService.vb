@@ -84,7 +84,7 @@ Public NotInheritable Class FlowRecordWriter
         Me.connection_string_ = connection_string
 
         ' Defaults flush at 200 buffered rows or every 20000 ms, whichever comes first. A cache
-        ' size of Integer.MaxValue means the interface limit in InterfaceExists is never reached.
+        ' size of Integer.MaxValue means the interface limit in IsOverInterfaceLimit is never reached.
         Me.SetBatchSize(200)
         Me.SetMaxCacheSize(Integer.MaxValue)
         Me.SetFlushInterval(20000)
@@ -103,15 +103,14 @@ Public NotInheritable Class FlowRecordWriter
     End Sub
 
     ''' <summary>
-    ''' The limit is stored in receive_max_interval_. A value of -1 turns off the interface-limit
-    ''' checks in WriteFlowRecord.
+    ''' A value of -1 turns off the interface-limit checks in WriteFlowRecord.
     ''' </summary>
     Public Function GetMaxCacheSize() As Integer
-        Return Me.receive_max_interval_
+        Return Me.max_cache_size_
     End Function
 
     Public Sub SetMaxCacheSize(ByVal value As Integer)
-        Me.receive_max_interval_ = value
+        Me.max_cache_size_ = value
     End Sub
 
     Public Function GetFlushInterval() As Integer
@@ -199,15 +198,15 @@ Public NotInheritable Class FlowRecordWriter
                                                                                 End Try
                                                                             End Sub), Nothing, 0, 3600000)
 
-        Me.receive_timer_elapsed_ = New System.Timers.Timer(Me.GetFlushInterval())
+        Me.flush_timer_ = New System.Timers.Timer(Me.GetFlushInterval())
 
         ' Elapsed is raised on thread-pool threads, so FlushData can run at the same time as
         ' WriteFlowRecord.
-        AddHandler Me.receive_timer_elapsed_.Elapsed, Sub(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
+        AddHandler Me.flush_timer_.Elapsed, Sub(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
                                                           Me.FlushData()
                                                       End Sub
 
-        Me.receive_timer_elapsed_.Start()
+        Me.flush_timer_.Start()
 
     End Sub
 
@@ -223,8 +222,7 @@ Public NotInheritable Class FlowRecordWriter
 
                     ' An exporter is keyed by its IPv4 address as an unsigned 32-bit value, and
                     ' exporters_ maps that key to the database id.
-                    Dim uintExporterIPAddress As UInt32 = AddressHelpers.AddressToUInt(fr.FlowExporter.Address)
-                    Dim exporter_id As UInteger = uintExporterIPAddress
+                    Dim exporter_id As UInteger = AddressHelpers.AddressToUInt(fr.FlowExporter.Address)
                     Dim exporter_db_id As Integer = -1
 
                     If Not Me.exporters_.TryGetValue(exporter_id, exporter_db_id) Then
@@ -264,10 +262,10 @@ Public NotInheritable Class FlowRecordWriter
                     End If
                     row(11) = delta
 
-                    ' InterfaceExists returns True only for an uncached interface once the cache
+                    ' IsOverInterfaceLimit returns True only for an uncached interface once the cache
                     ' holds more entries than the limit. Interfaces already cached always pass.
                     If Not Me.GetMaxCacheSize() = -1 Then
-                        If Me.InterfaceExists(fr.InputInterfaceID, exporter_id) Then
+                        If Me.IsOverInterfaceLimit(fr.InputInterfaceID, exporter_id) Then
                             Return
                         End If
                     End If
@@ -278,7 +276,7 @@ Public NotInheritable Class FlowRecordWriter
                     Me.StoreInterface(fr.InputInterfaceID, exporter_id)
 
                     If Not Me.GetMaxCacheSize() = -1 Then
-                        If Me.InterfaceExists(fr.OutputInterfaceID, exporter_id) Then
+                        If Me.IsOverInterfaceLimit(fr.OutputInterfaceID, exporter_id) Then
                             Return
                         End If
                     End If
@@ -430,11 +428,11 @@ Public NotInheritable Class FlowRecordWriter
     End Sub
 
     ''' <summary>
-    ''' Despite the name, this returns True only when the pair is not cached and the cache is over
+    ''' Returns True only when the pair is not cached and the cache is over
     ''' the limit. For example, with a limit of 100 and 101 cached entries, new interfaces are
     ''' rejected and known ones are accepted.
     ''' </summary>
-    Private Function InterfaceExists(ByVal id As Integer, ByVal exporter_address As UInt32) As Boolean
+    Private Function IsOverInterfaceLimit(ByVal id As Integer, ByVal exporter_address As UInt32) As Boolean
         Dim interface_key As ExporterInterfaceKey = New ExporterInterfaceKey With {._exporterAddress = exporter_address, ._interfaceId = id}
 
         Return Not Me.interfaces_.ContainsKey(interface_key) AndAlso Me.interfaces_.Count > Me.GetMaxCacheSize()
@@ -470,7 +468,7 @@ Public NotInheritable Class FlowRecordWriter
     Private table_lock_ As New Object
 #Region "Timer"
     Private receive_timer_ As Threading.Timer
-    Private receive_timer_elapsed_ As System.Timers.Timer
+    Private flush_timer_ As System.Timers.Timer
 #End Region
 
     ''' <summary>
@@ -479,6 +477,6 @@ Public NotInheritable Class FlowRecordWriter
     Private exporters_ As Dictionary(Of UInt32, Integer) = New Dictionary(Of UInteger, Integer)
     Private interfaces_ As Dictionary(Of ExporterInterfaceKey, Boolean) = New Dictionary(Of ExporterInterfaceKey, Boolean)
     Private send_max_buffersize_ As Integer
-    Private receive_max_interval_ As Integer
+    Private max_cache_size_ As Integer
     Private send_max_interval_ As Integer
 End Class

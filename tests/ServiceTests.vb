@@ -8,7 +8,7 @@ Public Class ServiceTests
     Implements IDisposable
 
     Private ReadOnly _id As String = "svctest" & Guid.NewGuid().ToString("N").Substring(0, 8)
-    Private ReadOnly _dataFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetMessageFour())
+    Private ReadOnly _dataFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), LocalizedText.GetDataFolderName())
 
     Private Shared Function Field(Of T)(target As Object, name As String) As T
         Return CType(target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target), T)
@@ -44,7 +44,7 @@ Public Class ServiceTests
         Dim log As String = ReadLog()
         Assert.Contains(Messages.LocalizedMessage23(), log)
         Assert.Contains("License loading failed", log)
-        Assert.False(Field(Of FlowCollector2)(service, "_BinProcessor").IsCollecting())
+        Assert.False(Field(Of FlowPacketCollector)(service, "_BinProcessor").IsCollecting())
         Assert.False(Field(Of IFlowAggregator)(service, "_FlowAggregator").IsRunning())
     End Sub
 
@@ -56,7 +56,7 @@ Public Class ServiceTests
         Invoke(service, "OnContinue")
         Dim first As IFlowAggregator = Field(Of IFlowAggregator)(service, "_FlowAggregator")
         Assert.True(first.IsRunning())
-        Assert.True(Field(Of FlowCollector2)(service, "_BinProcessor").IsCollecting())
+        Assert.True(Field(Of FlowPacketCollector)(service, "_BinProcessor").IsCollecting())
 
         Invoke(service, "OnCustomCommand", 129)
         Dim second As IFlowAggregator = Field(Of IFlowAggregator)(service, "_FlowAggregator")
@@ -64,7 +64,7 @@ Public Class ServiceTests
         Assert.False(first.IsRunning())
         Assert.True(second.IsRunning())
 
-        Dim pipe As NamedPipes.Server = Field(Of NamedPipes.Server)(service, "_ServingProxy")
+        Dim pipe As NamedPipes.Server = Field(Of NamedPipes.Server)(service, "_PipeServer")
         pipe.Start()
         NamedPipes.Server.Send(Messages.LocalizedMessage18() & _id, "129")
         Dim waited As Integer = 0
@@ -79,13 +79,13 @@ Public Class ServiceTests
 
         Invoke(service, "OnPause")
         Assert.False(third.IsRunning())
-        Assert.False(Field(Of FlowCollector2)(service, "_BinProcessor").IsCollecting())
+        Assert.False(Field(Of FlowPacketCollector)(service, "_BinProcessor").IsCollecting())
         pipe.Stop()
     End Sub
 
     <Fact>
     Public Sub TheConsoleSwitchWithoutAnIdFails()
-        Assert.Throws(Of IndexOutOfRangeException)(Sub() ServiceLauncher.Run({LocalizedText.GetMessageFive()}))
+        Assert.Throws(Of IndexOutOfRangeException)(Sub() ServiceLauncher.Run({LocalizedText.GetConsoleSwitch()}))
     End Sub
 
     <Fact>

@@ -13,7 +13,7 @@ Imports QuataRo.Shared.Components2
 ''' Receives flow packets, writes them to binary log files and passes parsed records to the storage
 ''' </summary>
 ''' <remarks></remarks>
-Public NotInheritable Class FlowCollector2
+Public NotInheritable Class FlowPacketCollector
 
     Private _listeners As List(Of FlowListener)
     Private _broadcaster As TcpBroadcaster
@@ -136,7 +136,7 @@ Public NotInheritable Class FlowCollector2
         Next
 
         _isCollecting = True
-        If GetServiceID() = LocalizedText.GetMessageSeven() Then
+        If GetServiceID() = LocalizedText.GetReplaySwitch() Then
             Call New Thread(Sub() ReplayBinFiles(Environment.GetCommandLineArgs())).Start()
         End If
         Logger.Status(Of String)(StringTable.GetString(1658659390), String.Join(StringTable.GetString(1658659559), startedPorts.ToArray()))
@@ -359,13 +359,13 @@ Public NotInheritable Class FlowCollector2
         Dim format As String = String.Empty
         Select Case GetConfig().CompressionMode
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.None
-                format = LocalizedText.GetMessageOne()
+                format = LocalizedText.GetBinFileNameFormat()
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.Zip
-                format = LocalizedText.GetMessageNine()
+                format = LocalizedText.GetZipFileNameFormat()
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.GZip
-                format = LocalizedText.GetMessageThree()
+                format = LocalizedText.GetGZipFileNameFormat()
             Case Else
-                format = LocalizedText.GetMessageOne()
+                format = LocalizedText.GetBinFileNameFormat()
         End Select
 
         PathHelpers.EnsurePathExists(GetConfig().BinLogPath)
@@ -385,8 +385,7 @@ Public NotInheritable Class FlowCollector2
         fileName = CreateBinFileName()
         _binFileSize = 0
 
-        Dim mode As IPCollector.FlowCollectorConfig.CompressionModeEnum = GetConfig().CompressionMode
-        Select Case mode
+        Select Case GetConfig().CompressionMode
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.None
                 Return New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read)
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.Zip
@@ -394,20 +393,18 @@ Public NotInheritable Class FlowCollector2
                 ' first entry.
                 Dim zip As New Ionic.Zip.ZipOutputStream(fileName)
                 zip.CompressionLevel = Ionic.Zlib.CompressionLevel.BestSpeed
-                zip.PutNextEntry(LocalizedText.GetMessageTwo())
+                zip.PutNextEntry(LocalizedText.GetZipEntryName())
                 Return zip
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.GZip
                 ' leaveOpen is False, so closing the gzip stream also closes the file.
-                Dim gzip As New Ionic.Zlib.GZipStream(New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read), Ionic.Zlib.CompressionMode.Compress, False)
-                Return gzip
+                Return New Ionic.Zlib.GZipStream(New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read), Ionic.Zlib.CompressionMode.Compress, False)
         End Select
 
         Return New FileStream(fileName, FileMode.Append, FileAccess.Write, FileShare.Read)
     End Function
 
     Private Function OpenBinStreamForRead(fileName As String) As Stream
-        Dim mode As IPCollector.FlowCollectorConfig.CompressionModeEnum = GetConfig().CompressionMode
-        Select Case mode
+        Select Case GetConfig().CompressionMode
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.None
                 Return New FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Read, FileShare.Read)
             Case IPCollector.FlowCollectorConfig.CompressionModeEnum.Zip
