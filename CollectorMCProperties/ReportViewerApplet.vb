@@ -1,4 +1,3 @@
-Imports System.Xml
 Imports System.IO
 Imports System.Reflection
 Imports Microsoft.Reporting.WinForms
@@ -75,10 +74,6 @@ Public NotInheritable Class ReportViewerApplet
 
     Private Function ItemClick(ByVal path As String) As Boolean Implements IManagementApplet.ItemClick
         Return False
-    End Function
-
-    <System.Runtime.InteropServices.DllImport("shell32.dll", EntryPoint:="SHGetFolderPath")>
-    Private Shared Function SHGetFolderPath(ByVal p0 As System.IntPtr, ByVal p1 As Integer, ByVal p2 As System.IntPtr, ByVal p3 As UInt32, <System.Runtime.InteropServices.Out()> ByVal p4 As System.Text.StringBuilder) As Integer
     End Function
 
     Private Function GetCommonDocumentsFolder() As String
